@@ -1,0 +1,235 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmRegistration
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.BarManager1 = New DevExpress.XtraBars.BarManager(Me.components)
+        Me.Bar1 = New DevExpress.XtraBars.Bar()
+        Me.barStart = New DevExpress.XtraBars.BarButtonItem()
+        Me.BarDeregister = New DevExpress.XtraBars.BarButtonItem()
+        Me.BarRegStat = New DevExpress.XtraBars.BarStaticItem()
+        Me.barexit = New DevExpress.XtraBars.BarButtonItem()
+        Me.barDockControlTop = New DevExpress.XtraBars.BarDockControl()
+        Me.barDockControlBottom = New DevExpress.XtraBars.BarDockControl()
+        Me.barDockControlLeft = New DevExpress.XtraBars.BarDockControl()
+        Me.barDockControlRight = New DevExpress.XtraBars.BarDockControl()
+        Me.barStop = New DevExpress.XtraBars.BarButtonItem()
+        Me.BarSetdirectory = New DevExpress.XtraBars.BarButtonItem()
+        Me.BarSetFilewithVersionName = New DevExpress.XtraBars.BarButtonItem()
+        Me.BarSendRequest = New DevExpress.XtraBars.BarButtonItem()
+        Me.GridControl1 = New DevExpress.XtraGrid.GridControl()
+        Me.GridView1 = New DevExpress.XtraGrid.Views.Grid.GridView()
+        Me.SidePanel1 = New DevExpress.XtraEditors.SidePanel()
+        Me.ListBox1 = New System.Windows.Forms.ListBox()
+        CType(Me.BarManager1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.GridControl1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.GridView1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SidePanel1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'BarManager1
+        '
+        Me.BarManager1.Bars.AddRange(New DevExpress.XtraBars.Bar() {Me.Bar1})
+        Me.BarManager1.DockControls.Add(Me.barDockControlTop)
+        Me.BarManager1.DockControls.Add(Me.barDockControlBottom)
+        Me.BarManager1.DockControls.Add(Me.barDockControlLeft)
+        Me.BarManager1.DockControls.Add(Me.barDockControlRight)
+        Me.BarManager1.Form = Me
+        Me.BarManager1.Items.AddRange(New DevExpress.XtraBars.BarItem() {Me.barexit, Me.barStop, Me.BarSetdirectory, Me.BarSetFilewithVersionName, Me.barStart, Me.BarSendRequest, Me.BarDeregister, Me.BarRegStat})
+        Me.BarManager1.MaxItemId = 8
+        '
+        'Bar1
+        '
+        Me.Bar1.BarName = "Tools"
+        Me.Bar1.DockCol = 0
+        Me.Bar1.DockRow = 0
+        Me.Bar1.DockStyle = DevExpress.XtraBars.BarDockStyle.Top
+        Me.Bar1.LinksPersistInfo.AddRange(New DevExpress.XtraBars.LinkPersistInfo() {New DevExpress.XtraBars.LinkPersistInfo(DevExpress.XtraBars.BarLinkUserDefines.PaintStyle, Me.barStart, DevExpress.XtraBars.BarItemPaintStyle.CaptionGlyph), New DevExpress.XtraBars.LinkPersistInfo(DevExpress.XtraBars.BarLinkUserDefines.PaintStyle, Me.BarDeregister, DevExpress.XtraBars.BarItemPaintStyle.CaptionGlyph), New DevExpress.XtraBars.LinkPersistInfo(Me.BarRegStat), New DevExpress.XtraBars.LinkPersistInfo(DevExpress.XtraBars.BarLinkUserDefines.PaintStyle, Me.barexit, DevExpress.XtraBars.BarItemPaintStyle.CaptionGlyph)})
+        Me.Bar1.Text = "Tools"
+        '
+        'barStart
+        '
+        Me.barStart.Caption = "Start Client Service"
+        Me.barStart.Id = 4
+        Me.barStart.ImageOptions.Image = Global.Upgrader.My.Resources.Resources._32_Flag_Green
+        Me.barStart.Name = "barStart"
+        '
+        'BarDeregister
+        '
+        Me.BarDeregister.Caption = "Clear List"
+        Me.BarDeregister.Id = 6
+        Me.BarDeregister.ImageOptions.Image = Global.Upgrader.My.Resources.Resources.Patch
+        Me.BarDeregister.Name = "BarDeregister"
+        '
+        'BarRegStat
+        '
+        Me.BarRegStat.Caption = "status"
+        Me.BarRegStat.Id = 7
+        Me.BarRegStat.Name = "BarRegStat"
+        '
+        'barexit
+        '
+        Me.barexit.Caption = "Exit"
+        Me.barexit.Id = 0
+        Me.barexit.ImageOptions.Image = Global.Upgrader.My.Resources.Resources._32_Exit
+        Me.barexit.Name = "barexit"
+        '
+        'barDockControlTop
+        '
+        Me.barDockControlTop.CausesValidation = False
+        Me.barDockControlTop.Dock = System.Windows.Forms.DockStyle.Top
+        Me.barDockControlTop.Location = New System.Drawing.Point(0, 0)
+        Me.barDockControlTop.Manager = Me.BarManager1
+        Me.barDockControlTop.Size = New System.Drawing.Size(1304, 40)
+        '
+        'barDockControlBottom
+        '
+        Me.barDockControlBottom.CausesValidation = False
+        Me.barDockControlBottom.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.barDockControlBottom.Location = New System.Drawing.Point(0, 624)
+        Me.barDockControlBottom.Manager = Me.BarManager1
+        Me.barDockControlBottom.Size = New System.Drawing.Size(1304, 0)
+        '
+        'barDockControlLeft
+        '
+        Me.barDockControlLeft.CausesValidation = False
+        Me.barDockControlLeft.Dock = System.Windows.Forms.DockStyle.Left
+        Me.barDockControlLeft.Location = New System.Drawing.Point(0, 40)
+        Me.barDockControlLeft.Manager = Me.BarManager1
+        Me.barDockControlLeft.Size = New System.Drawing.Size(0, 584)
+        '
+        'barDockControlRight
+        '
+        Me.barDockControlRight.CausesValidation = False
+        Me.barDockControlRight.Dock = System.Windows.Forms.DockStyle.Right
+        Me.barDockControlRight.Location = New System.Drawing.Point(1304, 40)
+        Me.barDockControlRight.Manager = Me.BarManager1
+        Me.barDockControlRight.Size = New System.Drawing.Size(0, 584)
+        '
+        'barStop
+        '
+        Me.barStop.Caption = "Stop Client Service"
+        Me.barStop.Id = 1
+        Me.barStop.ImageOptions.Image = Global.Upgrader.My.Resources.Resources.Swatches
+        Me.barStop.Name = "barStop"
+        '
+        'BarSetdirectory
+        '
+        Me.BarSetdirectory.Caption = "Set File Directory"
+        Me.BarSetdirectory.Id = 2
+        Me.BarSetdirectory.ImageOptions.Image = Global.Upgrader.My.Resources.Resources._32_Folder_Open
+        Me.BarSetdirectory.Name = "BarSetdirectory"
+        '
+        'BarSetFilewithVersionName
+        '
+        Me.BarSetFilewithVersionName.Caption = "Set File with version Name"
+        Me.BarSetFilewithVersionName.Id = 3
+        Me.BarSetFilewithVersionName.ImageOptions.Image = Global.Upgrader.My.Resources.Resources._32_Document_Search
+        Me.BarSetFilewithVersionName.Name = "BarSetFilewithVersionName"
+        '
+        'BarSendRequest
+        '
+        Me.BarSendRequest.Caption = "Test"
+        Me.BarSendRequest.Id = 5
+        Me.BarSendRequest.ImageOptions.Image = Global.Upgrader.My.Resources.Resources.Certificate
+        Me.BarSendRequest.Name = "BarSendRequest"
+        '
+        'GridControl1
+        '
+        Me.GridControl1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GridControl1.Location = New System.Drawing.Point(0, 0)
+        Me.GridControl1.MainView = Me.GridView1
+        Me.GridControl1.MenuManager = Me.BarManager1
+        Me.GridControl1.Name = "GridControl1"
+        Me.GridControl1.Size = New System.Drawing.Size(430, 584)
+        Me.GridControl1.TabIndex = 4
+        Me.GridControl1.ViewCollection.AddRange(New DevExpress.XtraGrid.Views.Base.BaseView() {Me.GridView1})
+        '
+        'GridView1
+        '
+        Me.GridView1.GridControl = Me.GridControl1
+        Me.GridView1.Name = "GridView1"
+        Me.GridView1.OptionsBehavior.Editable = False
+        Me.GridView1.OptionsCustomization.AllowGroup = False
+        Me.GridView1.OptionsView.ShowIndicator = False
+        '
+        'SidePanel1
+        '
+        Me.SidePanel1.Controls.Add(Me.GridControl1)
+        Me.SidePanel1.Dock = System.Windows.Forms.DockStyle.Left
+        Me.SidePanel1.Location = New System.Drawing.Point(0, 40)
+        Me.SidePanel1.Name = "SidePanel1"
+        Me.SidePanel1.Size = New System.Drawing.Size(431, 584)
+        Me.SidePanel1.TabIndex = 9
+        Me.SidePanel1.Text = "SidePanel1"
+        '
+        'ListBox1
+        '
+        Me.ListBox1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ListBox1.FormattingEnabled = True
+        Me.ListBox1.Location = New System.Drawing.Point(431, 40)
+        Me.ListBox1.Name = "ListBox1"
+        Me.ListBox1.Size = New System.Drawing.Size(873, 584)
+        Me.ListBox1.TabIndex = 10
+        '
+        'frmRegistration
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(1304, 624)
+        Me.Controls.Add(Me.ListBox1)
+        Me.Controls.Add(Me.SidePanel1)
+        Me.Controls.Add(Me.barDockControlLeft)
+        Me.Controls.Add(Me.barDockControlRight)
+        Me.Controls.Add(Me.barDockControlBottom)
+        Me.Controls.Add(Me.barDockControlTop)
+        Me.Name = "frmRegistration"
+        Me.Text = "frmRegistration"
+        CType(Me.BarManager1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.GridControl1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.GridView1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.SidePanel1.ResumeLayout(False)
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents BarManager1 As DevExpress.XtraBars.BarManager
+    Friend WithEvents Bar1 As DevExpress.XtraBars.Bar
+    Friend WithEvents barStart As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barStop As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents BarSendRequest As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents BarDeregister As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barexit As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents barDockControlTop As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents barDockControlBottom As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents barDockControlLeft As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents barDockControlRight As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents BarSetdirectory As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents BarSetFilewithVersionName As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents GridControl1 As DevExpress.XtraGrid.GridControl
+    Friend WithEvents GridView1 As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents ListBox1 As ListBox
+    Friend WithEvents SidePanel1 As DevExpress.XtraEditors.SidePanel
+    Friend WithEvents BarRegStat As DevExpress.XtraBars.BarStaticItem
+End Class

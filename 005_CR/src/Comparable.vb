@@ -1,0 +1,3 @@
+Public Class Comparable
+
+End Class

@@ -1,0 +1,8 @@
+Public Class DatabaseInit
+
+    Sub initdatabase()
+
+
+    End Sub
+
+End Class

@@ -1,0 +1,3 @@
+Public Class Packetsniff
+
+End Class

@@ -1,0 +1,3 @@
+Public Class Registry
+
+End Class

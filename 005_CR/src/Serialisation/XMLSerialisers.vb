@@ -1,0 +1,110 @@
+Imports CR.FilesandDir
+
+Namespace Serialisation
+Public Class XMLSerialise
+    Private _path As String
+    Public Property serr As String
+    Public Sub New()
+
+    End Sub
+    Public Sub New(ByVal path As String)
+        _path = path
+    End Sub
+    Public Property Path As String
+        Get
+            Return _path
+        End Get
+        Set(ByVal value As String)
+            _path = value
+        End Set
+    End Property
+
+    Public Sub Serialise(ByVal obj As Object)
+        Try
+            DirectoryCreator.CreateDirectory(Me.Path)
+            Dim ser As New System.Xml.Serialization.XmlSerializer((obj.GetType))
+            If System.IO.File.Exists(_path) Then
+                System.IO.File.Delete(_path)
+            End If
+            Using tw As System.IO.TextWriter = New System.IO.StreamWriter(_path)
+                ser.Serialize(tw, obj)
+            End Using
+
+        Catch ex As Exception
+            serr = ex.Message
+
+        End Try
+    End Sub
+    Public Function Deserialise(Of t)() As t
+        If Not (IO.File.Exists(_path)) Then
+            Return nothing
+        End If
+        Try
+            Dim ser As New System.Xml.Serialization.XmlSerializer(GetType(t))
+            Using read As System.Xml.XmlReader = System.Xml.XmlReader.Create(_path)
+                Return ser.Deserialize(read)
+            End Using
+        Catch ex As Exception
+            serr = ex.Message
+            Return Nothing
+            'This would happen if there wass previously an XML file but the structure of the object has changed. New Fields were added
+        End Try
+
+    End Function
+
+
+End Class
+Public Class XMLSerialiser
+    Private _path As String
+    Public Property serr As String
+    Public Sub New()
+
+    End Sub
+    Public Sub New(ByVal path As String)
+        _path = path
+    End Sub
+    Public Property Path As String
+        Get
+            Return _path
+        End Get
+        Set(ByVal value As String)
+            _path = value
+        End Set
+    End Property
+
+    Public Sub Serialise(ByVal obj As Object)
+        Try
+            DirectoryCreator.CreateDirectory(Me.Path)
+            Dim ser As New System.Xml.Serialization.XmlSerializer((obj.GetType))
+            If System.IO.File.Exists(_path) Then
+                System.IO.File.Delete(_path)
+            End If
+            Using tw As System.IO.TextWriter = New System.IO.StreamWriter(_path)
+                ser.Serialize(tw, obj)
+            End Using
+
+        Catch ex As Exception
+            serr = ex.Message
+
+        End Try
+    End Sub
+    Public Function Deserialise(Of T)() As T
+        Dim ser As New System.Xml.Serialization.XmlSerializer(GetType(T))
+        If Not (IO.File.Exists(_path)) Then
+            Return Nothing
+        End If
+        Using read As System.Xml.XmlReader = System.Xml.XmlReader.Create(_path)
+            Try
+                Return ser.Deserialize(read)
+            Catch ex As Exception
+                serr = ex.Message
+                Return Nothing
+                'This would happen if there wass previously an XML file but the structure of the object has changed. New Fields were added
+            End Try
+        End Using
+
+    End Function
+
+
+End Class
+End Namespace

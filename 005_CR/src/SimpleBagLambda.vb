@@ -1,0 +1,4 @@
+Public Class SimpleBagLambda
+
+
+End Class

@@ -1,0 +1,6 @@
+Public Class autoIncermentVersion
+
+   
+
+   
+End Class

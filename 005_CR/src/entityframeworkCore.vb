@@ -1,0 +1,8 @@
+Public Class entityframeworkCore
+
+    Sub ImporDtabase()
+
+    End Sub
+
+
+End Class

@@ -1,0 +1,2 @@
+Public Class network
+End Class

@@ -1,0 +1,12 @@
+Namespace Common
+  ''' <summary>
+  ''' Values are not sequential. Keep them as set wherever they are compared as numbers.
+  ''' </summary>
+  Public Enum ActionResult
+    Ok = 0
+    No_Data = 1
+    Time_Out = 7
+    Exception = 4
+    Fail_No_Reason = 8
+  End Enum
+End Namespace
