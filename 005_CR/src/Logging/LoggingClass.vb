@@ -1,14 +1,15 @@
 Imports System.Threading.Tasks
 Namespace Logging
 ''' <summary>
-''' Wraps an ALogBase. Without a logger, LogData, LogAlways and LogException fall back to
-''' My.Application.Log, while LogSpecial, LogFirst and LogInDebug drop the message.
+''' Wraps an ALogBase. Without a logger, LogData, LogAlways and LogException fall back to one
+''' My.Application.Log shared by all threads, while LogSpecial, LogFirst and LogInDebug drop the message.
 ''' </summary>
 Public Class LoggingClass
     Implements IDebugger
 
 
     Protected _logger As ALogBase
+    Private Shared ReadOnly _appLog As Microsoft.VisualBasic.Logging.Log = My.Application.Log
     ''' <summary>
     ''' False by default, so LogSpecial writes nothing until it is set.
     ''' </summary>
@@ -46,7 +47,7 @@ Public Class LoggingClass
             _logger.LogMessage(msg, bonlyinDebug)
 
         Else
-            My.Application.Log.WriteEntry("no logger " & msg)
+            _appLog.WriteEntry("no logger " & msg)
         End If
     End Sub
 
@@ -55,7 +56,7 @@ Public Class LoggingClass
             _logger.LogAlways(msg)
 
         Else
-            My.Application.Log.WriteEntry("no logger " & msg)
+            _appLog.WriteEntry("no logger " & msg)
         End If
     End Sub
 
@@ -87,7 +88,7 @@ Public Class LoggingClass
             _logger.LogException(preamble, ex, True)
 
         Else
-            My.Application.Log.WriteEntry("no logger " & preamble & " " & ex.Message)
+            _appLog.WriteEntry("no logger " & preamble & " " & ex.Message)
         End If
 
     End Sub
