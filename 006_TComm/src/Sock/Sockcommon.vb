@@ -12,6 +12,8 @@ Namespace Sock
     TryReceiveAfterSend = 7
     Close = 8
     EndAccept = 9
+    Listen = BeginAccept
+    Accept = EndAccept
   End Enum
 
   ''' <summary>

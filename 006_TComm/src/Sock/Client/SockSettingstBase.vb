@@ -10,7 +10,7 @@ Public MustInherit Class ClientSettingsBase
     Public MustOverride Property RemotePort As Integer Implements TordeLix.Sock.IClientSettings.RemotePort
 
 
-    Public Property LocalPort As Integer = 0
+    Public Property LocalPort As Integer = 0 Implements TordeLix.Sock.IClientSettings.LocalPort
 
 
     ''' <summary>
