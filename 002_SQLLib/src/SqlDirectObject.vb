@@ -157,7 +157,7 @@ Public MustInherit Class SqlDirectObject
     Private Function GetDefaultvalue(sprop As String) As Object
         ' Any exception here ends in Nothing rather than propagating.
         Try
-            Dim prop = Me.GetType.GetProperties(sprop)
+            Dim prop = Me.GetType.GetProperty(sprop)
             If Not prop Is Nothing Then
 
 

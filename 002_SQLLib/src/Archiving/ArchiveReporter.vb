@@ -210,7 +210,7 @@ Namespace Archiving
             Public Overridable Function RunqueryWithexit(Of g As {New, SqlObject})(ByVal sqldata As SqlObject.JoinInfo, Optional ByVal lst As List(Of g) = Nothing) As List(Of g)
                 If lst Is Nothing Then lst = New List(Of g)
                 sqldata.ShouldClearAfterBuildList = False
-                For Each data In _dict.Values
+                For Each data As ITableDataService In _dict.Values
                     For Each k As g In data.GetListFromQuery(Of g)(sqldata)
                         lst.Add(k)
                     Next
@@ -223,7 +223,7 @@ Namespace Archiving
             Public Overridable Function RunqueryById(Of g As {New, SqlObject})(ByVal sqldata As SqlObject.JoinInfo, ByVal archid As Long, Optional ByVal lst As List(Of g) = Nothing) As List(Of g)
                 If lst Is Nothing Then lst = New List(Of g)
                 sqldata.ShouldClearAfterBuildList = False
-                For Each data In _dict.Values
+                For Each data As ITableDataService In _dict.Values
                     If data.ContainsID(archid) Then
                         ' Points the shared sqldata at this table before querying it.
                         sqldata.SQLObject.SetTableName(data.TableName)

@@ -370,6 +370,8 @@ Public MustInherit Class ArchiverBase(Of t As {SqlObject, New}, c As {SqlObject,
         Public Function ContainsID(archid As Long) As Boolean Implements ITableDataService.ContainsID
             Return _atb.ContainsId(archid)
         End Function
+        Public Property NextTableDataService As ITableDataService Implements ITableDataService.NextTableDataService
+        Public Property PrevTableDataService As ITableDataService Implements ITableDataService.PrevTableDataService
 
         ''' <summary>
         ''' Retargets sqldata to this table, and blanks the primary key name when the object is of
@@ -657,6 +659,8 @@ Public MustInherit Class ArchiverBase(Of t As {SqlObject, New}, c As {SqlObject,
         Overloads Function Contains(sDate As Date) As Boolean
         Overloads Function GetListFromQuery(Of g As {New, SqlObject})(sqldata As SqlObject.JoinInfo) As List(Of g)
         Function ContainsID(archid As Long) As Boolean
+        Property NextTableDataService As ITableDataService
+        Property PrevTableDataService As ITableDataService
 
     End Interface
 

@@ -182,7 +182,7 @@ Partial Public Class Bpobject
                 End If
 
 
-                For Each join In _Joins.lst
+                For Each join As BPJoin In _Joins.lst
 
                     join.AddObjects(dr, tobj)
 
@@ -229,7 +229,7 @@ Partial Public Class Bpobject
 
                 End If
 
-                For Each join In _Joins.lst
+                For Each join As BPJoin In _Joins.lst
 
                     join.AddObjects(dr, CType(tobj, Bpobject))
 
@@ -749,7 +749,7 @@ Partial Public Class Bpobject
                 whh.UpdateWhereIndex(index)
             Next
 
-            For Each join In _Joins.lst
+            For Each join As BPJoin In _Joins.lst
 
                 join.UpdateWhereIndexes(index)
 
@@ -828,7 +828,7 @@ Partial Public Class Bpobject
 
             End If
 
-            For Each join In _Joins.lst
+            For Each join As BPJoin In _Joins.lst
 
                 join.AddSelects(str)
 
@@ -860,7 +860,7 @@ Partial Public Class Bpobject
             End If
 
 
-            For Each join In _Joins.lst
+            For Each join As BPJoin In _Joins.lst
 
 
 
@@ -968,7 +968,7 @@ Partial Public Class Bpobject
 
             Next
 
-            For Each join In _Joins.lst
+            For Each join As BPJoin In _Joins.lst
 
                 join.AddWherestrings(wstr)
 

@@ -4,8 +4,8 @@ Namespace ObjectBased
 ''' Typed data access for one Bpobject type t. New is required because queries are built from a
 ''' fresh t's property holder.
 ''' </summary>
-Public Class DBFGen(Of t As {CR.ObjectBased.Bpobject, New})
-    Inherits CR.ObjectBased.DBFuncs
+Public Class DBFGen(Of t As {Bpobject, New})
+    Inherits DBFuncs
 
 
     Public Function GetOne(qu As Bpobject.SelectQuery) As t
@@ -18,7 +18,7 @@ Public Class DBFGen(Of t As {CR.ObjectBased.Bpobject, New})
         Return GetDictAll(Of t)()
     End Function
 
-    Sub New(srv As CR.Connections.IBPSQLService)
+    Sub New(srv As IBPSQLService)
         MyBase.New(srv)
     End Sub
 
@@ -210,7 +210,7 @@ Public Class DBFGen(Of t As {CR.ObjectBased.Bpobject, New})
     Public Function GetAllByNameOf(Of c As {t, New})(obj As CR.INameObject) As IList
         Dim n = New c
         Dim bph = n.GetNewBPholder
-        Dim bpp = bph.Item(obj.NameProperty)
+        Dim bpp = bph(obj.NameProperty)
         Dim sq = Me.GetNewSelectquery
         sq.OrderAscending(bpp)
         Return sq.GetListFromQuery(Of c)(srv)
@@ -226,7 +226,7 @@ Public Class DBFGen(Of t As {CR.ObjectBased.Bpobject, New})
     Public Function GetAllByName(obj As CR.INameObject) As IList
         Dim n = New t
         Dim bph = n.GetNewBPholder
-        Dim bpp = bph.Item(obj.NameProperty)
+        Dim bpp = bph(obj.NameProperty)
         Dim sq = Me.GetNewSelectquery
         sq.OrderAscending(bpp)
         Return sq.GetListFromQuery(Of t)(srv)

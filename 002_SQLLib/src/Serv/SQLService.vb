@@ -727,7 +727,7 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
     Public Overridable Function SaveObjectwithProps(obj As t, ParamArray props() As String) As Boolean Implements IService(Of t).SaveObjectwithProps
         Me.SaveObjectWithPropertyList(obj, props)
     End Function
-    Public Overridable Function SaveObjectFourProperties(obj As IUniqueIDObject, sprop1 As String, sprop2 As String, sprop3 As String, sprop4 As String) As Boolean Implements IService(Of t).SaveObjectFourProperties
+    Public Overridable Function SaveObjectFourProperties(obj As CR.IUniqueIDObject, sprop1 As String, sprop2 As String, sprop3 As String, sprop4 As String) As Boolean Implements IService(Of t).SaveObjectFourProperties
         Dim lst As New List(Of String)
         lst.Add(sprop1)
         lst.Add(sprop2)
@@ -736,7 +736,7 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
         Return SaveObjectWithPropertyList(obj, lst)
 
     End Function
-    Public Overridable Function SaveObjectThreeProperties(obj As IUniqueIDObject, sprop1 As String, sprop2 As String, sprop3 As String) As Boolean Implements IService(Of t).SaveObjectThreeProperties
+    Public Overridable Function SaveObjectThreeProperties(obj As CR.IUniqueIDObject, sprop1 As String, sprop2 As String, sprop3 As String) As Boolean Implements IService(Of t).SaveObjectThreeProperties
         Dim lst As New List(Of String)
         lst.Add(sprop1)
         lst.Add(sprop2)
@@ -901,7 +901,7 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
     ''' </summary>
     ''' <param name="obj"></param>
     ''' <returns></returns>
-    Public Function GetAllByOrderFromObj(obj As INameObject) As IList
+    Public Function GetAllByOrderFromObj(obj As INameObject) As IList Implements CR.IGetAllerByName.GetAllByOrderFromObj
         ' obj must also be a SqlObject, or the CType fails with InvalidCastException.
         Dim js As SqlObject.JoinInfo = CType(obj, SqlObject).SqlData()
         js.OrderAscending(obj.NameProperty)

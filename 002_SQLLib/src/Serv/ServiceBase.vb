@@ -1,7 +1,7 @@
 Imports SQLLib.Tables
 Imports CR.Connections
 Imports SQLLib.Serv.Errors
-Imports SqlObject
+Imports SQLLib.SqlObject
 Imports SQLLib.Tables.TableBuilder
 
 Namespace Serv
