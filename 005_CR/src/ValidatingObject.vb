@@ -49,7 +49,7 @@ Public Class NotifyChangeObject
 End Class
 Public MustInherit Class ValidatingObject
     Implements INotifyPropertyChanged
-    Protected validators As Dictionary(Of String, RuleBase)
+    Protected validators As New Dictionary(Of String, RuleBase)
     Public T = True
     Public Sub New()
 
