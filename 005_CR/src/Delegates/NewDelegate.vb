@@ -13,7 +13,7 @@ Public Class NewDelegate
     Private _del As OneParamDel
     Private _f As System.Windows.Forms.Form
 
-    Private _ar As New AutoResetEvent(True)
+    Private _ar As New ManualResetEvent(True)
 
     Sub New(indf As INewDelegateForm)
         _ifrm = indf

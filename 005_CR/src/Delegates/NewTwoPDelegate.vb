@@ -12,7 +12,7 @@ Public Class NewTwoPDelegate
     Private Delegate Sub TwoParamDel(ByVal obj As Object, ByVal obj2 As Object)
     Private _del As TwoParamDel
     Private _f As System.Windows.Forms.Form
-    Private _ar As New AutoResetEvent(True)
+    Private _ar As New ManualResetEvent(True)
 
     Sub New(indf As INewTwoPDelegatewithForm)
         _ifrm = indf

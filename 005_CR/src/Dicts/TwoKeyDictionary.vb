@@ -255,7 +255,7 @@ Public Class TwokeyDictionary(Of A, B, C)
         End If
     End Sub
 
-    Public Function TryGetdict(keya As A, dict As Dictionary(Of B, C)) As Boolean
+    Public Function TryGetdict(keya As A, ByRef dict As Dictionary(Of B, C)) As Boolean
         Return _dict.TryGetValue(keya, dict)
     End Function
 

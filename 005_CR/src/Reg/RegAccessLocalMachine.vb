@@ -154,7 +154,7 @@ Namespace Reg
                         sval = defaultval
                     End If
 
-                    dirObject(KeyName) = defaultval
+                    dirObject(KeyName) = sval
                 Else
                     sval = dirObject(KeyName)
                 End If

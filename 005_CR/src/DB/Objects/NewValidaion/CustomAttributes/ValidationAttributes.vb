@@ -37,7 +37,7 @@ Public Class IntNotequalto
     End Sub
 
     Public Overrides Function IsValid(value As Object) As Boolean
-        If CInt(value) > _restrictedVal Then
+        If CInt(value) <> _restrictedVal Then
             Return True
         End If
         Return False
