@@ -19,7 +19,7 @@ Public Class frmClientServiceTest
         End Get
     End Property
 
-    Public Property AllowLog As Boolean Implements IFormLogger.AllowLog, ICRLogger.AllowLog
+    Public Property AllowLog As Boolean Implements IFormLogger.AllowLog
 
     Public ReadOnly Property IsUpgraderApp As Boolean Implements ICRLogger.IsUpgraderApp
         Get

@@ -19,7 +19,7 @@ Public Class frmExludedfiles
     Private Sub SetDatasource(Optional lststr As List(Of String) = Nothing)
         If IsNothing(lststr) Then lststr = _df.AllExcludeFilesList
         Dim slist As New List(Of StringWrapper)
-        For Each str In lststr
+        For Each str As String In lststr
             slist.Add(New StringWrapper(str))
         Next
         Me.StringWrapperBindingSource.DataSource = slist

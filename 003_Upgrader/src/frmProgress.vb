@@ -39,7 +39,7 @@ Public Class frmProgress
         End Get
     End Property
 
-    Public ReadOnly Property frm As Form Implements SULogic.FileClient.IGrandParent.frm
+    Public ReadOnly Property frm As Form Implements CR.Logging.IFormLogger.Form
         Get
             Return Me
         End Get
