@@ -1,0 +1,27 @@
+Imports CR.Logging
+Imports SULogic.FileClient
+
+Namespace ParentApps.UpgraderService
+''' <summary>
+''' A client of the upgrade service for the host's application: receives its files from the
+''' Downstream server once per ConnectandStart, through FileClient (whose TestDirectoryPath the
+''' host may change after Init).
+''' </summary>
+Public Class PrirobexHomeupgraderSeviceClient
+    Inherits FileClientApp
+
+    Public ReadOnly Property FileClient As FileReceiver
+        Get
+            Return _client
+        End Get
+    End Property
+
+    Public Sub Init(gp As IGrandParent, formlogger As IFormLogger, dinfo As DirectoryPathInfo)
+        InitClient(gp, formlogger, Nothing, dinfo, Downstream())
+    End Sub
+
+    Public Sub ShutDownExternal()
+        StopClient()
+    End Sub
+End Class
+End Namespace
