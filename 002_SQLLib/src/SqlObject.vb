@@ -497,7 +497,7 @@ Public MustInherit Class SqlObject
 
         Private Function Getupdates() As String
             Dim ssql As String = ""
-            ssql = "Update " & GetupdateFrom("") & _Top
+            ssql = "Update " & sAlias & _Top
             ssql &= " SET "
             Dim ncount As Integer = 0
             If _lstUpdate IsNot Nothing Then
@@ -507,6 +507,8 @@ Public MustInherit Class SqlObject
                     ncount += 1
                 Next
             End If
+            ' With joins the clauses name aliases, so the aliased tables follow in a FROM.
+            If _lstJoins IsNot Nothing Then ssql &= GetFrom("")
             Return ssql
         End Function
 

@@ -27,6 +27,7 @@ Namespace Archiving
             ' The order of these adds must match MAINCON = 0 and ARCHCON = 1.
             _lstCD.Add(sb.DBDetails)
             _lstCD.Add(archcd)
+            _Archreg = archcd
             EH = sb.EH
         End Sub
         Public Enum Connections As Integer

@@ -179,6 +179,8 @@ Partial Public Class Bpobject
                     tobj.SetDataRow(dr, Me.bph)
                     l.Add(tobj)
 
+                Else
+                    tobj = l(l.IndexOf(tobj))
                 End If
 
 

@@ -316,7 +316,7 @@ Public MustInherit Class Bpobject
     Public MustOverride Function GetNewBPholder() As BPHolder
 
     Public Overridable Sub SetDataRow(dr As DataRow, bph As BPHolder) Implements IdrObject.SetDataRow
-
+        For Each bp In bph.Getdict.Values : bp.SetPropertyvalue(dr, Me) : Next
     End Sub
     Public Overrides Function Equals(obj As Object) As Boolean
 
@@ -964,7 +964,7 @@ nexti:
         End Function
         Friend Overridable Sub SetPropertyvalue(dr As DataRow, bpObject As Bpobject)
 
-            Dim obj As Object = GetPropertyvalue(dr, bpObject)
+            Dim obj As Object = GetPropertyvalue(dr, bpo:=bpObject)
 
             ' A column missing from the row leaves the property unchanged.
             If obj Is Nothing Then
@@ -1909,7 +1909,7 @@ nexti:
 
             For Each parv In _updatelst
 
-                parv.Index += 1
+                index += 1 : parv.Index = index
 
             Next
 
@@ -1951,8 +1951,6 @@ nexti:
             i = 0
 
             UpdateWhereIndexes(i)
-
-            i = 0
 
             UpdateUpdateIndexes(i)
 

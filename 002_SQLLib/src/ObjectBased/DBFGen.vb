@@ -94,7 +94,7 @@ Public Class DBFGen(Of t As {Bpobject, New})
                                                     ParamArray props() As Bpobject.BuilderProp) As Boolean
 
 
-        MyBase.SaveObject(obj, props)
+        Return MyBase.SaveObject(obj, props)
     End Function
 
     ''' <summary>

@@ -22,11 +22,11 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
     ''' <remarks></remarks>
     Public Function CheckColumnAdd(cb As TableBuilder.ColumnBuilder, ByRef serr As String) As Boolean
         ' The schema query returns a single count. Zero means the column is missing and gets
-        ' added, and any other count counts as already present. No rows at all is reported through
+        ' added, and any other count counts as already present. No rows at all (or a failed query) is reported through
         ' serr and returns False.
         Dim slq As String = CheckColumnExistsql(cb.Parent.TableName, cb.ColumnName)
         Dim dt As DataTable = GetDataTableFromsql(slq)
-        If (dt.Rows.Count > 0) Then
+        If dt IsNot Nothing AndAlso (dt.Rows.Count > 0) Then
             If (dt.Rows(0)(0) = 0) Then
                 Return Addcolumn(cb, serr)
             Else
@@ -376,7 +376,7 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
         Dim dt As DataTable = GetDataTableFromsql(stsql)
         ' The query is expected to return a count in the first column of the first row, and any
         ' count above zero means the table exists.
-        If (dt.Rows.Count > 0) AndAlso (dt.Rows(0)(0) > 0) Then
+        If dt IsNot Nothing AndAlso (dt.Rows.Count > 0) AndAlso (dt.Rows(0)(0) > 0) Then
             Return True
         Else
             Return False
@@ -725,7 +725,7 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
 
     End Sub
     Public Overridable Function SaveObjectwithProps(obj As t, ParamArray props() As String) As Boolean Implements IService(Of t).SaveObjectwithProps
-        Me.SaveObjectWithPropertyList(obj, props)
+        Return Me.SaveObjectWithPropertyList(obj, props)
     End Function
     Public Overridable Function SaveObjectFourProperties(obj As CR.IUniqueIDObject, sprop1 As String, sprop2 As String, sprop3 As String, sprop4 As String) As Boolean Implements IService(Of t).SaveObjectFourProperties
         Dim lst As New List(Of String)

@@ -466,7 +466,6 @@ Public Class TableBuilder
             ' A unique-identifier column ignores ColumnType and is always NOT NULL.
             If isuniqueid Then
                 sb += " uniqueidentifier"
-                sb += " NOT NULL"
 
             ElseIf Me.ColumnType = DBTYPE.VarChar Then
                 sb += " varchar( " & Size & ") "
@@ -482,8 +481,8 @@ Public Class TableBuilder
             If Me.IsAutoIncrement Then
                 sb += " IDENTITY(1,1) "
             End If
-            ' A key column is always NOT NULL, whatever Allownull says.
-            If ISPK Then
+            ' A key or unique-identifier column is always NOT NULL, whatever Allownull says.
+            If ISPK OrElse isuniqueid Then
                 sb += " NOT NULL"
             Else
                 If Allownull Then
