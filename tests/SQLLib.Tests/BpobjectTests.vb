@@ -100,5 +100,20 @@ Public Class BpobjectTests
         Assert.Equal(4, lst(0).Region.PrimaryKey)
         Assert.Equal("North", lst(0).Region.RName)
         Assert.Same(lst(0).Region, lst(1).Region)
+
+        ' One region over two rows: both customers land in the one listed region.
+        Dim rq = Bpobject.BPQuery.GetNewSelectquery(Of Region)()
+        rq.InnerJoin(rh.Custs)
+        Assert.Equal("Select Epr0.*,Epr1.* From Regions as Epr0 INNER JOIN Cust as Epr1 on Epr1.RegionID = Epr0.RegionID", Text(rq.GetComand))
+        dt = New DataTable
+        dt.Columns.Add("RegionID", GetType(Integer))
+        dt.Columns.Add("RName", GetType(String))
+        dt.Columns.Add("CustID", GetType(Integer))
+        dt.Columns.Add("Name", GetType(String))
+        dt.Columns.Add("RegionID1", GetType(Integer))
+        dt.Rows.Add(4, "North", 1, "Ann", 4)
+        dt.Rows.Add(4, "North", 2, "Bob", 4)
+        Dim regions = rq.GetObjectList(Of Region)(dt)
+        Assert.Equal({"Ann", "Bob"}, regions.Single.Custs.Select(Function(c) c.Name))
     End Sub
 End Class

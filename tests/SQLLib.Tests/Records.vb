@@ -65,11 +65,13 @@ Public Class Region
     Public Class Holder
         Inherits BPHolder
         Public RName As New BuilderProp("RName")
+        Public Custs As New ListProp("Custs")
         Public Sub New()
             MyBase.New(GetType(Region))
         End Sub
     End Class
     Public Property RName As String
+    Public Property Custs As List(Of Cust)
     Public Overrides ReadOnly Property GetTableName As String
         Get
             Return "Regions"
