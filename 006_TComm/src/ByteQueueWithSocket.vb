@@ -82,7 +82,7 @@ Public MustInherit Class ByteQueueWithSocket(Of t)
     ' Needs _soc to be a Csr. A GetSocket override returning another type must also override
     ' Senddata.
     Dim cl = TryCast(_soc, Csr)
-    Dim ba As New Agarlano.BawithSoc(GetBytes(data))
+    Dim ba As New Agarlano.BawithSoc(GetBytes(data)) With {.awaitreply = ReplyRequired}
     Dim reply = cl.SendBuff(ba)
     HandleReply(reply)
   End Sub
@@ -120,6 +120,8 @@ Public MustInherit Class ByteQueueWithSocket(Of t)
     Sub New(settings As IClientSettings, parent As ByteQueueWithSocket(Of t))
       MyBase.New(CType(settings, IClientRegularConnectSettings))
       _parent = parent
+      ' With a reply required, SendBuff waits for it; otherwise a receive loop would take it.
+      CommenceReadOnStartup = Not parent.ReplyRequired
     End Sub
 
     ''' <summary>

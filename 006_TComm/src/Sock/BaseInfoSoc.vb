@@ -66,6 +66,8 @@ Public Class BaseInfoSoc
     ''' </summary>
     Public Sub Close()
         If Not isClosed Then
+            ' Set first: closing completes a pending accept or read, whose callback reads the flag.
+            isClosed = True
             soc.Close()
         End If
 

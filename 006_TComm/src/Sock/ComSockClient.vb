@@ -476,8 +476,8 @@ Public MustInherit Class ComSocketBase
                     r = basinfo.soc.BeginReceive(basinfo.ba.Buff, 0, basinfo.ba.Buff.Length, SocketFlags.None, Nothing, Nothing)
                 Else
                     ' With a callback the IAsyncResult is not kept, so RunAsy returns Nothing and
-                    ' the callback handles completion.
-                    basinfo.soc.BeginReceive(basinfo.ba.Buff, basinfo.BufReadStartPoint, basinfo.BufReadSize, SocketFlags.None, s._asc, Nothing)
+                    ' the callback handles completion; it gets the reply holder as its state.
+                    basinfo.soc.BeginReceive(basinfo.ba.Buff, basinfo.BufReadStartPoint, basinfo.BufReadSize, SocketFlags.None, s._asc, basinfo)
 
                 End If
 

@@ -301,7 +301,7 @@ Public Class SockServer
     End Sub
 #End Region
     Public Function SendToIPAddress(ba As CR.Bytes.ByteAppender, sIPaddress As String) As Boolean
-        If _ListenInfo.soc.Connected Then
+        If IsConnected Then
             Dim sh = _dictSocket.getSocket(sIPaddress)
             If sh IsNot Nothing Then
                 If sh.Connected Then

@@ -225,8 +225,8 @@ Namespace SycroSocket
 
 
     ''' <summary>
-    ''' Runs until something clears sb.TryReceive: a HandleReceive override, or an exception such as
-    ''' a 10 second ReceiveAsync timeout. Each pass receives into a new buffer of Receivbuffen
+    ''' Runs until something clears sb.TryReceive: a HandleReceive override, the peer closing (a
+    ''' zero-byte read), or an exception such as a 10 second ReceiveAsync timeout. Each pass receives into a new buffer of Receivbuffen
     ''' bytes, and -1 means the Receivebuflen setting.
     ''' </summary>
     Protected Overridable Sub TryReceiveSendLoop(Of t As {New, CR.Bytes.ByteAppender})(sb As SockBuff, Optional Receivbuffen As Integer = -1)
@@ -239,6 +239,7 @@ Namespace SycroSocket
         Else
           sb.Receive(Of t)(Receivbuffen)
         End If
+        If sb.BytesReadorwritten = 0 Then Exit While
         Dim ret = HandleReceive(sb)
         If ret IsNot Nothing Then
           ' Drops the received buffer before Send puts the reply into sb.ba.

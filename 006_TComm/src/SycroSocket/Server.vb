@@ -45,6 +45,7 @@ Namespace SycroSocket
             TryReceiveSendLoop(Of ByteAppender)(newsock)
             AfterTryReceiveSendLoop(newsock)
             LogInDebug("closing socket at end of TryReceiveSendLoop " + newsock.ToString())
+            newsock.Close()
 
           Catch ex As Exception
             LogException("ConnectandListen " + If(newsock?.ToString(), Nothing), ex)

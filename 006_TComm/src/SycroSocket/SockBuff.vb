@@ -144,7 +144,8 @@ Namespace SycroSocket
     End Function
 
     ''' <summary>
-    ''' Each call allocates a new t of len bytes. It returns 0 without logging when the peer closed.
+    ''' Each call allocates a new t of len bytes, cut to the bytes read. It returns 0 without logging
+    ''' when the peer closed.
     ''' On a 10000 ms timeout it logs the last send, then throws.
     ''' </summary>
     Public Overridable Function ReceiveAsync(Of t As {New, CR.Bytes.ByteAppender})(len As Integer) As Integer
@@ -156,6 +157,7 @@ Namespace SycroSocket
         BytesReadorwritten = _soc.EndReceive(wait)
         ' A zero-byte read means the remote side closed. ba keeps its full len-byte buffer.
         If BytesReadorwritten = 0 Then Return 0
+        CutDataFromBytesRead()
 
         If _baseParent IsNot Nothing AndAlso _baseParent.AlwaysLogRead Then
           _baseParent.LogInDebug("ReceiveAsync " + CStr(Me.BytesReadorwritten) + " " + ba.GetCPlusPlusString(False))
@@ -215,7 +217,7 @@ Namespace SycroSocket
     ''' </summary>
     Public Function GetBaAt(Of t As {ByteAppender, New})(index As Long, len As Long) As t
       Dim ReturnValue As New t()
-      len = Math.Min(ReturnValue.Length - index, len)
+      len = Math.Min(ba.Length - index, len)
       If len > 0 Then
         ReturnValue.Append(ba.GetBuffAt(index, len))
         Return ReturnValue

@@ -134,6 +134,7 @@ Namespace AGarlaNo.Server
 
         Public Overrides Sub Close()
             MyBase.Close()
+            _ADictBase.Disconnectall()
         End Sub
 
 #End Region

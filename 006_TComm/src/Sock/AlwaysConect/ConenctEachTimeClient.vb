@@ -38,6 +38,8 @@ Public Class ConenctEachTimeClient
             Return False
         End If
     End Function
+    ''' <param name="awaitReply">Wait up to TimeoutMS for the reply, which then replaces the bytes of
+    ''' BA. No reply within TimeoutMS counts as a failure.</param>
     ''' <returns>True if send ok.</returns>
     Public Function SendBuff(BA As CR.Bytes.ByteAppender, awaitReply As Boolean) As Boolean
         If ShouldTrysend() = False Then
@@ -59,6 +61,13 @@ Public Class ConenctEachTimeClient
                 If success Then
                     s.EndConnect(connected_ASR)
                     s.Send(BA.Buff)
+                    If awaitReply Then
+                        s.ReceiveTimeout = _settings.TimeoutMS
+                        Dim reply As New CR.Bytes.ByteAppender(_settings.ReceiveBuffLen)
+                        reply.Cut(s.Receive(reply.Buff))
+                        BA.Clear()
+                        BA.Append(reply)
+                    End If
                     ' The shutdown signals the end of data to the peer before the socket is
                     ' disposed.
                     s.Shutdown(Net.Sockets.SocketShutdown.Both)
