@@ -50,6 +50,7 @@ Namespace SycroSocket
           Catch ex As Exception
             LogException("ConnectandListen " + If(newsock?.ToString(), Nothing), ex)
             OnConnectfail(ex, newsock)
+            newsock?.Close()
             If _ListeningSocOK = False Then Exit While
           End Try
         End While
