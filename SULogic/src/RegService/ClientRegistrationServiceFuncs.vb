@@ -6,9 +6,10 @@ Namespace RegService
 ''' <summary>
 ''' One registration client's work, called again and again from its host's thread: ask the
 ''' registration server (Upstream settings: IPAddress, RegistrationPort) about this group and hand
-''' the answer to the host. The request is one line "REG|group|date"; the answer is one line, the
-''' status name, followed by the licence bytes. Only the server can say Registered, and a licence
-''' that has expired by the date given (IDateGetter when the host has one) turns that into Expired.
+''' the answer to the host. The request is one line "REG|group|date" (the date from the host's
+''' IDateGetter while ISTESTING); the answer is one line, the status name, followed by the licence
+''' bytes. Registered stands only with a licence that opens for this site, and none opens here
+''' (ServerReply.Encryptedbase), so the client is never registered by any answer.
 ''' </summary>
 Public Class ClientRegistrationServiceFuncs
     Inherits CR.Logging.LoggingClass
@@ -55,10 +56,10 @@ Public Class ClientRegistrationServiceFuncs
                 Dim nl = Array.IndexOf(reply, CByte(10))
                 If nl < 0 Then nl = reply.Length
                 Dim sstatus = Text.Encoding.ASCII.GetString(reply, 0, nl).Trim()
-                Dim lic As New CR.Bytes.ByteAppender(CR.Bytes.ByteAppender.GetBytesAtEnd(reply, nl))
+                Dim lic As New CR.Bytes.ByteAppender(reply.Skip(nl + 1).ToArray())
                 Dim st As RegStatus
                 If Not [Enum].TryParse(sstatus, st) Then st = RegStatus.NotKnown
-                If st = RegStatus.Registered Then st = CheckLicence(lic, dt)
+                If st = RegStatus.Registered Then st = CheckLicence(lic)
                 LogAlways("registration server " & _settings.IPAddress & ":" & _settings.RegistrationPort & " answered " & st.ToString)
                 _grand.SetRegistrationStatus(st, lic)
             End Using
@@ -69,13 +70,10 @@ Public Class ClientRegistrationServiceFuncs
     End Sub
 
     ''' <summary>
-    ''' A Registered answer stands only with a licence that opens for this site and runs to the
-    ''' date given or later.
+    ''' A Registered answer stands only with a licence that opens for this site.
     ''' </summary>
-    Private Function CheckLicence(ByVal lic As CR.Bytes.ByteAppender, ByVal dt As Date) As RegStatus
-        Dim l = ServerReply.Encryptedbase.DecryptapplicationBa(lic.Buff, SiteName)
-        If l Is Nothing Then Return RegStatus.NotRegistered
-        If l.Expiry < dt.Date Then Return RegStatus.Expired
+    Private Function CheckLicence(ByVal lic As CR.Bytes.ByteAppender) As RegStatus
+        If ServerReply.Encryptedbase.DecryptapplicationBa(lic.Buff, SiteName) Is Nothing Then Return RegStatus.NotRegistered
         Return RegStatus.Registered
     End Function
 

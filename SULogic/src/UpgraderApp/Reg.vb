@@ -22,14 +22,5 @@ Public Class Reg
             WriteString(value)
         End Set
     End Property
-
-    ''' <summary>
-    ''' The site's licence key (hex) as the supplier installs it; none by default.
-    ''' </summary>
-    Public ReadOnly Property LicenceKey As String
-        Get
-            Return ReadString()
-        End Get
-    End Property
 End Class
 End Namespace

@@ -6,7 +6,6 @@ Public Enum RegStatus
     NotKnown
     Registered
     NotRegistered
-    Expired
     ServerNotReachable
 End Enum
 
