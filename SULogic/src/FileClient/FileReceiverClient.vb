@@ -7,9 +7,10 @@ Imports TComm.SycroSocket
 Namespace FileClient
 ''' <summary>
 ''' The client side of FileServer: asks for one application's files and writes each, once whole,
-''' into the application's folder, or into TestDirectoryPath when that is set. A file it replaces
-''' with other bytes is kept first in the folder's PreviousVersion (see RevertToPrevious). The
-''' parent hears AfterFileDataReceived for every piece received.
+''' into the application's folder, or into TestDirectoryPath when that is set. A file already
+''' holding the same bytes is left alone; one it replaces is kept first in the folder's
+''' PreviousVersion (see RevertToPrevious). The parent hears AfterFileDataReceived for every piece
+''' received.
 ''' </summary>
 Partial Public Class FileReceiver
     Inherits Client
@@ -189,16 +190,20 @@ Partial Public Class FileReceiver
         Dim data = _fb.GetFileBytes().Buff
         Dim spath = Path.Combine(_targetdir, _fname)
         Directory.CreateDirectory(_targetdir)
-        If File.Exists(spath) AndAlso Not File.ReadAllBytes(spath).SequenceEqual(data) Then
-            Dim prev = Path.Combine(_targetdir, DirectoryPathInfo.DirectoryFiles.PreviousFolderName)
-            Directory.CreateDirectory(prev)
-            File.Copy(spath, Path.Combine(prev, _fname), True)
+        Dim same = False
+        If File.Exists(spath) Then
+            same = File.ReadAllBytes(spath).SequenceEqual(data)
+            If Not same Then
+                Dim prev = Path.Combine(_targetdir, DirectoryPathInfo.DirectoryFiles.PreviousFolderName)
+                Directory.CreateDirectory(prev)
+                File.Copy(spath, Path.Combine(prev, _fname), True)
+            End If
         End If
-        File.WriteAllBytes(spath, data)
+        If Not same Then File.WriteAllBytes(spath, data)
         _done += _fb.FileLength
         FilesReceived += 1
         _fb = Nothing
-        LogAlways("wrote " & spath & " " & data.Length & " bytes")
+        LogAlways(If(same, "unchanged ", "wrote ") & spath & " " & data.Length & " bytes")
     End Sub
 
     Public Overrides Sub LogAlways(msg As String)
