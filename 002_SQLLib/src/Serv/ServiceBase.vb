@@ -311,7 +311,7 @@ Public MustInherit Class ServiceBase
 
     Public Function PerformsqlNonquery(sql As String) As Boolean
         Dim cmd As New SqlClient.SqlCommand(sql)
-        Return RuncmdNonquery(cmd)
+        Return RuncmdNonquery(cmd) >= 0
     End Function
 
     Public Function GetDataTableFromJoin(jo As JoinInfo) As DataTable
