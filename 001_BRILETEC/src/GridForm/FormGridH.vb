@@ -95,7 +95,7 @@ Public Class FormGridH(Of t As {SQLLib.SqlObject, New})
         SetFocusData()
         ' A throwaway instance is created only to read the caption, which relies on the New
         ' constraint.
-        Dim i = TryCast(Activator.CreateInstance(Of t)(), BRILETEC.CR.INameObject)
+        Dim i = TryCast(Activator.CreateInstance(Of t)(), CR.INameObject)
         If i IsNot Nothing Then
             AddButton.Caption = "Add New " + i.Caption
         End If

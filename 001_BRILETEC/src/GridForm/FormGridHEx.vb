@@ -40,7 +40,7 @@ Public Class FormGridHEx(Of t As {SQLLib.SqlObject, New}, C As t)
             GridView1.FocusedRowHandle = 0
         End If
         SetFocusData()
-        Dim i = TryCast(Activator.CreateInstance(Of t)(), BRILETEC.CR.INameObject)
+        Dim i = TryCast(Activator.CreateInstance(Of t)(), CR.INameObject)
         If i IsNot Nothing Then
             AddButton.Caption = "Add New " + i.Caption
         End If
