@@ -32,8 +32,13 @@ Public Class ServiceControl
             Return _sc.ServiceName
         End Get
         Set(value As String)
-            _sc.ServiceName = value
-
+            Try
+                _sc.ServiceName = value
+            Catch ex As Exception
+                ' Mono has no service control: the control stays inactive and says what it answered.
+                _refreshfail = True
+                barStatus.Text = value & " " & ex.Message
+            End Try
         End Set
     End Property
 

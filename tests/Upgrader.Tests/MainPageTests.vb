@@ -1,0 +1,138 @@
+Imports System.IO
+Imports System.Reflection
+Imports SULogic
+
+''' <summary>
+''' The Main page's jobs, through the program's own forms.
+''' </summary>
+Public Class MainPageTests
+    Inherits SettingsTest
+
+    <Fact>
+    Public Sub Start_ShowsVersion_AndCtrlSShowsDebugPage()
+        Using f As New Upgrader.frmMain
+            f.Show()
+            Application.DoEvents()
+            Assert.StartsWith("Version ", f.barVersion.Caption)
+            Assert.False(f.rpdebug.Visible)
+            GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Control Or Keys.S)})
+            Assert.True(f.rpdebug.Visible)
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SettingsPath_SaveWritesRegistry()
+        Dim other = Path.Combine(Dir, "other")
+        Using f As New Upgrader.frmSettingsFilepath
+            f.Show()
+            Dim reg = CType(f.RegBindingSource.DataSource, UpgraderApp.Reg)
+            Assert.Equal(Dir, reg.UpgraderSettingsPath)
+            reg.UpgraderSettingsPath = other
+            Assert.Equal(Dir, DirectoryPathInfo.UpgraderSettingsPath)
+            f.barSave.PerformClick()
+        End Using
+        Assert.Equal(other, DirectoryPathInfo.UpgraderSettingsPath)
+    End Sub
+
+    <Fact>
+    Public Sub ApplicationDirectories_AddEditSaveReload()
+        Dim appdir = Path.Combine(Dir, "App")
+        Directory.CreateDirectory(appdir)
+        File.WriteAllText(Path.Combine(appdir, "App.exe"), "x")
+        Using f As New Upgrader.frmApplicationDirectories
+            f.Show()
+            Dim di = CType(Field(f, "_di"), DirectoryPathInfo)
+            Dim df As New DirectoryPathInfo.DirectoryFiles
+            df.SetFilwithversion(Path.Combine(appdir, "App.exe"))
+            di.DirectoryList.Add(df)
+            Using fe As New Upgrader.frmExtensions(df)
+                fe.Show()
+                fe.barAddfile.PerformClick()
+                CType(fe.StringWrapperBindingSource.DataSource, List(Of CR.StringWrapper))(0).StrValue = ".dll"
+                fe.barSave.PerformClick()
+            End Using
+            df.AllExcludeFilesList = New List(Of String) From {"a.cfg", "b.cfg"}
+            Using fx As New Upgrader.frmExludedfiles(df)
+                fx.Show()
+                fx.barSave.PerformClick()
+            End Using
+            f.barSave.PerformClick()
+        End Using
+        Dim back = DirectoryPathInfo.Deserialise(False, False).DirectoryList.Single()
+        Assert.Equal("App", back.ApplicationName)
+        Assert.Equal(appdir, back.FileDirectory)
+        Assert.Equal({".dll"}, back.Extensions)
+        Assert.Equal({"a.cfg", "b.cfg"}, back.AllExcludeFilesList)
+    End Sub
+
+    <Fact>
+    Public Sub UpgraderDirectory_CopyRevertCompareSave()
+        Dim src = Path.Combine(Dir, "src"), dst = Path.Combine(Dir, "dst")
+        Directory.CreateDirectory(Path.Combine(src, DirectoryPathInfo.DirectoryFiles.PreviousFolderName))
+        Directory.CreateDirectory(dst)
+        File.WriteAllText(Path.Combine(src, "a.txt"), "new")
+        File.WriteAllText(Path.Combine(src, DirectoryPathInfo.DirectoryFiles.PreviousFolderName, "a.txt"), "old")
+        Using f As New Upgrader.frmUpgraderDirectories, answer As New DialogAnswerer
+            f.Show()
+            Dim di = CType(Field(f, "_di"), DirectoryPathInfo)
+            di.Upgrader.FileDirectory = src
+            di.Upgrader.TestDirectoryPath = dst
+            f.barcopytotest.PerformClick()
+            Assert.Equal("new", File.ReadAllText(Path.Combine(dst, "a.txt")))
+            f.BarRevert.PerformClick()
+            Assert.Equal("old", File.ReadAllText(Path.Combine(src, "a.txt")))
+            Using c As New Upgrader.frmCompare(di.Upgrader)
+                c.Show()
+                Dim fd = CType(c.BteAndFileFunctions_FilediffsBindingSource.DataSource, BteAndFileFunctions.Filediffs)
+                fd.FileName1 = Path.Combine(src, "a.txt")
+                fd.FileName2 = Path.Combine(dst, "a.txt")
+                c.bargetResult.PerformClick()
+                Assert.Equal("files differ at byte 0", fd.ErrorCompare)
+                Assert.Equal("6F-6C-64", fd.checkbyts1)
+            End Using
+            f.barSave.PerformClick()
+        End Using
+        Assert.Equal(dst, DirectoryPathInfo.Deserialise().Upgrader.TestDirectoryPath)
+    End Sub
+
+    <Fact>
+    Public Sub UpstreamAndDownstream_SaveReload()
+        Using f As New Upgrader.frmServerSettings
+            f.Show()
+            CType(f.ServerUploadsettingsBindingSource.DataSource, ServerUploadSettings).Port = 12345
+            f.barSave.PerformClick()
+        End Using
+        Using f As New Upgrader.frmClientSettings
+            f.Show()
+            CType(f.ClientUploadsettingsBindingSource.DataSource, ClientUploadsettings).RegistrationPort = 12346
+            f.barSave.PerformClick()
+        End Using
+        Assert.Equal(12345, ServerUploadSettings.Deserialise().Port)
+        Assert.Equal(12346, ClientUploadsettings.Deserialise().RegistrationPort)
+    End Sub
+
+    <Fact>
+    Public Sub LogFile_ListsTodaysLog_AndDeletesOnConfirm()
+        Logging.UpgradeLogger.Inst.LogAlways("log file test line")
+        Using f As New Upgrader.frmLogFile, answer As New DialogAnswerer
+            f.Show()
+            Assert.True(File.Exists(f.Text))
+            Assert.Contains(f.listBox1.Items.Cast(Of Object), Function(o) o.ToString.Contains("log file test line"))
+            f.barDelete.PerformClick()
+            Assert.False(File.Exists(f.Text))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Service_ShowsStatus_AndOpensLog()
+        Using f As New Upgrader.frmService, answer As New DialogAnswerer
+            f.Show()
+            Application.DoEvents()
+            Dim status = f.ServiceControl1.Controls.Find("barStatus", True).Single().Text
+            Assert.Contains("Prirobex Upgrader Service", status)
+            f.OpenLoggingForm("some.log", Logging.UpgradeLogger.Inst)
+            Assert.Contains("some.log", answer.Captions)
+        End Using
+    End Sub
+End Class
