@@ -28,6 +28,7 @@ Namespace XtraEditors
             Controls.Add(Inner)
             Size = New Size(100, 20)
             AddHandler properties.Changed, Sub() ShowValue()
+            AddHandler DataBindings.CollectionChanged, Sub() HookBoundItem()
         End Sub
 
         Friend ReadOnly Property Repository As RepositoryItem
@@ -74,6 +75,48 @@ Namespace XtraEditors
         ''' <summary>Called by the inner control's change event with the value the user entered.</summary>
         Protected Sub UserChanged(value As Object)
             If Not _showing Then EditValue = value
+        End Sub
+
+        Private _manager As BindingManagerBase
+        Private _item As INotifyPropertyChanged
+
+        Private Function EditValueBinding() As Binding
+            Return DataBindings.Cast(Of Binding)().FirstOrDefault(Function(b) b.PropertyName = "EditValue")
+        End Function
+
+        Protected Overrides Sub OnBindingContextChanged(e As EventArgs)
+            MyBase.OnBindingContextChanged(e)
+            HookBoundItem()
+        End Sub
+
+        ''' <summary>
+        ''' Follows the bound item's PropertyChanged, so a change made to the item in code is read back
+        ''' into EditValue; the current item is followed through the binding manager.
+        ''' </summary>
+        Private Sub HookBoundItem()
+            Dim b = EditValueBinding()
+            Dim bm = If(b Is Nothing, Nothing, b.BindingManagerBase)
+            If bm IsNot _manager Then
+                If _manager IsNot Nothing Then RemoveHandler _manager.CurrentChanged, AddressOf BoundCurrentChanged
+                _manager = bm
+                If bm IsNot Nothing Then AddHandler bm.CurrentChanged, AddressOf BoundCurrentChanged
+            End If
+            Dim cur = If(bm IsNot Nothing AndAlso bm.Count > 0 AndAlso bm.Position >= 0, TryCast(bm.Current, INotifyPropertyChanged), Nothing)
+            If cur IsNot _item Then
+                If _item IsNot Nothing Then RemoveHandler _item.PropertyChanged, AddressOf BoundPropertyChanged
+                _item = cur
+                If cur IsNot Nothing Then AddHandler cur.PropertyChanged, AddressOf BoundPropertyChanged
+            End If
+        End Sub
+
+        Private Sub BoundCurrentChanged(sender As Object, e As EventArgs)
+            HookBoundItem()
+        End Sub
+
+        Private Sub BoundPropertyChanged(sender As Object, e As PropertyChangedEventArgs)
+            Dim b = EditValueBinding()
+            If b Is Nothing Then Return
+            If String.IsNullOrEmpty(e.PropertyName) OrElse e.PropertyName = b.BindingMemberInfo.BindingField Then b.ReadValue()
         End Sub
 
         ''' <summary>Writes EditValue into the current item of each EditValue binding, converted.</summary>

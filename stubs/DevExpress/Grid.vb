@@ -23,8 +23,12 @@ Namespace XtraGrid
         Public Sub New()
             Controls.Add(_grid)
             AddHandler _grid.CurrentCellChanged, AddressOf GridCurrentCellChanged
-            AddHandler _grid.CellValueChanged, AddressOf GridCellValueChanged
+            _grid.VirtualMode = True
+            AddHandler _grid.CellValueNeeded, AddressOf GridCellValueNeeded
+            AddHandler _grid.CellValuePushed, AddressOf GridCellValuePushed
             AddHandler _grid.MouseUp, AddressOf GridMouseUp
+            ' A lookup cell whose value is not in its list is shown empty instead of raising an error.
+            AddHandler _grid.DataError, Sub(s, e) e.ThrowException = False
         End Sub
 
         Public ReadOnly Property ViewCollection As New ViewRepositoryCollection
@@ -83,16 +87,20 @@ Namespace XtraGrid
         End Function
 
         Private Sub SourceListChanged(sender As Object, e As ListChangedEventArgs)
-            If View IsNot Nothing Then View.OnDataChanged()
+            OnDataChanged()
         End Sub
 
-        Private Sub OnDataChanged()
+        Friend Sub OnDataChanged()
             If _initializing Then Return
             If View IsNot Nothing Then View.OnDataChanged()
             BindGrid()
         End Sub
 
-        ''' <summary>Makes the DataGridView's columns from the view's visible columns and binds it.</summary>
+        ''' <summary>
+        ''' Makes the DataGridView's columns from the view's visible columns and sets its row count.
+        ''' The DataGridView runs in virtual mode: cell values are read from and written to the
+        ''' view's rows, so it needs no binding of its own.
+        ''' </summary>
         Friend Sub BindGrid()
             If _initializing OrElse View Is Nothing Then Return
             _syncing = True
@@ -103,12 +111,13 @@ Namespace XtraGrid
                     _grid.MultiSelect = gv.OptionsSelection.MultiSelect
                     _grid.RowHeadersVisible = gv.OptionsView.ShowIndicator
                 End If
-                _grid.DataSource = Nothing
+                _grid.RowCount = 0
                 _grid.Columns.Clear()
                 For Each c In View.Columns.Where(Function(x) x.Visible).OrderBy(Function(x) x.VisibleIndex)
                     _grid.Columns.Add(MakeGridColumn(c))
                 Next
-                _grid.DataSource = _dataSource
+                If _grid.Columns.Count > 0 Then _grid.RowCount = View.RowCount
+                _grid.Invalidate()
             Finally
                 _syncing = False
             End Try
@@ -138,17 +147,17 @@ Namespace XtraGrid
             Return col
         End Function
 
-        ''' <summary>Moves the DataGridView's current row to the view's focused row.</summary>
+        ''' <summary>Selects the view's focused row in the DataGridView.</summary>
         Friend Sub ShowFocus()
             If View Is Nothing OrElse _syncing Then Return
             Dim h = View.FocusedRowHandle
-            If h < 0 OrElse h >= _grid.Rows.Count OrElse _grid.Columns.Count = 0 Then Return
+            If h < 0 OrElse h >= _grid.RowCount Then Return
             _syncing = True
             Try
-                Dim cell = _grid.Rows(h).Cells.Cast(Of DataGridViewCell)().FirstOrDefault(Function(x) x.Visible)
-                If cell IsNot Nothing AndAlso _grid.CurrentCell IsNot cell Then _grid.CurrentCell = cell
-            Catch ex As InvalidOperationException
-                ' The grid refuses to move while it commits an edit; the view keeps its own focus.
+                If Not _grid.Rows(h).Selected Then
+                    _grid.ClearSelection()
+                    _grid.Rows(h).Selected = True
+                End If
             Finally
                 _syncing = False
             End Try
@@ -174,10 +183,24 @@ Namespace XtraGrid
             End Try
         End Sub
 
-        Private Sub GridCellValueChanged(sender As Object, e As DataGridViewCellEventArgs)
-            If _syncing OrElse View Is Nothing OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
-            Dim name = _grid.Columns(e.ColumnIndex).DataPropertyName
-            View.RaiseCellValueChanged(e.RowIndex, View.Columns(name), View.GetRowCellValue(e.RowIndex, View.Columns(name)))
+        Private Function ColumnAt(index As Integer) As GridColumn
+            Return View.Columns(_grid.Columns(index).DataPropertyName)
+        End Function
+
+        Private Sub GridCellValueNeeded(sender As Object, e As DataGridViewCellValueEventArgs)
+            If View Is Nothing OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            e.Value = View.GetRowCellValue(e.RowIndex, ColumnAt(e.ColumnIndex))
+        End Sub
+
+        ''' <summary>An edited cell is written to the row's property, then CellValueChanged is raised.</summary>
+        Private Sub GridCellValuePushed(sender As Object, e As DataGridViewCellValueEventArgs)
+            If View Is Nothing OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
+            Dim col = ColumnAt(e.ColumnIndex)
+            Dim row = View.GetRow(e.RowIndex)
+            Dim pd = If(row Is Nothing OrElse col Is Nothing, Nothing, TypeDescriptor.GetProperties(row).Find(col.FieldName, True))
+            If pd Is Nothing OrElse pd.IsReadOnly Then Return
+            pd.SetValue(row, XtraEditors.BaseEdit.ConvertTo(e.Value, pd.PropertyType))
+            View.RaiseCellValueChanged(e.RowIndex, col, pd.GetValue(row))
         End Sub
 
         ''' <summary>A right click on a row focuses it and shows the menu that PopupMenuShowing supplies.</summary>
@@ -376,8 +399,7 @@ Namespace XtraGrid.Views.Base
         Public Sub RefreshData()
             Dim bs = If(GridControl Is Nothing, Nothing, TryCast(GridControl.DataSource, BindingSource))
             If bs IsNot Nothing Then bs.ResetBindings(False)
-            OnDataChanged()
-            If GridControl IsNot Nothing Then GridControl.BindGrid()
+            If GridControl IsNot Nothing Then GridControl.OnDataChanged()
         End Sub
 
         ''' <summary>Appends a new item to the list and focuses it.</summary>
@@ -393,14 +415,14 @@ Namespace XtraGrid.Views.Base
             Else
                 lst.Add(Activator.CreateInstance(ListBindingHelper.GetListItemType(GridControl.DataSource)))
             End If
-            OnDataChanged()
+            GridControl.OnDataChanged()
             FocusedRowHandle = lst.Count - 1
         End Sub
 
         Public Sub DeleteRow(rowHandle As Integer)
             If rowHandle < 0 OrElse rowHandle >= RowCount Then Return
             GridControl.DataList().RemoveAt(rowHandle)
-            OnDataChanged()
+            GridControl.OnDataChanged()
         End Sub
 
         ''' <summary>
