@@ -18,7 +18,8 @@ Namespace XtraGrid
         Private _syncing As Boolean
         Private ReadOnly _grid As New DataGridView() With {.Dock = DockStyle.Fill, .AutoGenerateColumns = False,
             .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .AllowUserToAddRows = False,
-            .AllowUserToDeleteRows = False, .MultiSelect = False}
+            .AllowUserToDeleteRows = False, .MultiSelect = False, .Visible = False,
+            .BackgroundColor = SystemColors.Window}
 
         Public Sub New()
             Controls.Add(_grid)
@@ -117,6 +118,8 @@ Namespace XtraGrid
                     _grid.Columns.Add(MakeGridColumn(c))
                 Next
                 If _grid.Columns.Count > 0 Then _grid.RowCount = View.RowCount
+                ' Mono's DataGridView fails to paint without columns, so it is shown only with some.
+                _grid.Visible = _grid.Columns.Count > 0
                 _grid.Invalidate()
             Finally
                 _syncing = False

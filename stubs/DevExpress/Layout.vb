@@ -113,7 +113,7 @@ Namespace XtraLayout
         Implements ISupportInitialize
 
         Public Sub New()
-            SetStyle(ControlStyles.ResizeRedraw Or ControlStyles.OptimizedDoubleBuffer, True)
+            SetStyle(ControlStyles.ResizeRedraw Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.SupportsTransparentBackColor, True)
         End Sub
 
         Public Property Root As LayoutControlGroup
@@ -146,9 +146,9 @@ Namespace XtraLayout
                 For Each it In AllItems(Root)
                     Dim c = it.Control
                     If c Is Nothing OrElse Not it.TextVisible OrElse it.Text = "" OrElse Not c.Visible OrElse c.Parent IsNot Me Then Continue For
-                    Dim w = If(it.TextSize.Width > 0, it.TextSize.Width, CInt(e.Graphics.MeasureString(it.Text, Font).Width))
+                    Dim w = Math.Max(it.TextSize.Width, e.Graphics.MeasureString(it.Text, Font).Width)
                     Dim r As New RectangleF(c.Left - w - 5, c.Top, w + 2, c.Height)
-                    e.Graphics.DrawString(it.Text, Font, b, r, New StringFormat() With {.LineAlignment = StringAlignment.Center})
+                    e.Graphics.DrawString(it.Text, Font, b, r, New StringFormat(StringFormatFlags.NoWrap) With {.LineAlignment = StringAlignment.Center})
                 Next
             End Using
         End Sub
