@@ -281,7 +281,15 @@ Namespace XtraEditors
             n.Minimum = If(ranged, p.MinValue, Decimal.MinValue)
             n.Maximum = If(ranged, p.MaxValue, Decimal.MaxValue)
             n.Increment = If(p.Increment = 0, 1D, p.Increment)
-            n.DecimalPlaces = If(p.IsFloatValue, 2, 0)
+            ' A mask such as "N0" (or "0###") fixes the decimals; otherwise float values get two.
+            Dim m = p.Mask.EditMask
+            Dim places As Integer
+            If m.Length > 1 AndAlso "Nn".Contains(m(0)) AndAlso Integer.TryParse(m.Substring(1), places) Then
+                n.DecimalPlaces = places
+                n.ThousandsSeparator = True
+            Else
+                n.DecimalPlaces = If(m = "" AndAlso p.IsFloatValue, 2, 0)
+            End If
             n.ReadOnly = p.ReadOnly
             If value IsNot Nothing Then
                 Dim d As Decimal
