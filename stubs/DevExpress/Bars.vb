@@ -136,7 +136,6 @@ Namespace XtraBars
         Public Property Name As String
         Public Property CausesValidation As Boolean
         Public Property LargeWidth As Integer
-        Friend Property Manager As BarManager
 
         ''' <summary>Raises ItemClick as a click on one of the item's views would.</summary>
         Public Sub PerformClick()
@@ -478,21 +477,10 @@ Namespace XtraBars
     Public Class BarItems
         Inherits System.Collections.ObjectModel.Collection(Of BarItem)
 
-        Private ReadOnly _manager As BarManager
-
-        Friend Sub New(manager As BarManager)
-            _manager = manager
-        End Sub
-
         Public Sub AddRange(items As BarItem())
             For Each i In items
                 Add(i)
             Next
-        End Sub
-
-        Protected Overrides Sub InsertItem(index As Integer, item As BarItem)
-            MyBase.InsertItem(index, item)
-            item.Manager = _manager
         End Sub
     End Class
 
@@ -529,7 +517,6 @@ Namespace XtraBars
         Implements ISupportInitialize
 
         Public Sub New()
-            Items = New BarItems(Me)
         End Sub
 
         Public Sub New(container As IContainer)
@@ -538,7 +525,7 @@ Namespace XtraBars
         End Sub
 
         Public ReadOnly Property Bars As New Bars
-        Public ReadOnly Property Items As BarItems
+        Public ReadOnly Property Items As New BarItems
         Public ReadOnly Property DockControls As New BarDockControls
         Public ReadOnly Property RepositoryItems As New XtraEditors.Repository.RepositoryItemCollection
         Public Property Form As Control
@@ -572,17 +559,9 @@ Namespace XtraBars.Styles
     Public Class BarItemInfo
         Public Sub New(name As String, caption As String, imageIndex As Integer, itemType As Type, linkType As Type, viewInfoType As Type, painter As Painters.BarLinkPainter, arg8 As Boolean, arg9 As Boolean)
             Me.Name = name
-            Me.ItemType = itemType
-            Me.LinkType = linkType
-            Me.ViewInfoType = viewInfoType
-            Me.Painter = painter
         End Sub
 
         Friend ReadOnly Property Name As String
-        Friend ReadOnly Property ItemType As Type
-        Friend ReadOnly Property LinkType As Type
-        Friend ReadOnly Property ViewInfoType As Type
-        Friend ReadOnly Property Painter As Painters.BarLinkPainter
     End Class
 
     Public Class BarItemInfoCollection
