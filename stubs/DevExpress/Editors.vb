@@ -354,14 +354,20 @@ Namespace XtraEditors
         Protected Overrides Sub ShowValueCore(value As Object)
             Dim cb = DirectCast(Inner, ComboBox)
             Dim rows = Properties.Rows()
-            cb.Items.Clear()
+            Dim texts = rows.Cast(Of Object)().Select(Function(r) Properties.TextOf(r)).ToArray()
+            If Not texts.SequenceEqual(cb.Items.Cast(Of String)()) Then
+                cb.Items.Clear()
+                cb.Items.AddRange(texts)
+            End If
             Dim sel = -1
             For i = 0 To rows.Count - 1
-                cb.Items.Add(Properties.TextOf(rows(i)))
-                If sel < 0 AndAlso value IsNot Nothing AndAlso Object.Equals(Properties.ValueOf(rows(i)), value) Then sel = i
+                If value IsNot Nothing AndAlso Object.Equals(Properties.ValueOf(rows(i)), value) Then
+                    sel = i
+                    Exit For
+                End If
             Next
             cb.DropDownHeight = Math.Max(1, Properties.DropDownRows) * cb.ItemHeight + 2
-            cb.SelectedIndex = sel
+            If cb.SelectedIndex <> sel Then cb.SelectedIndex = sel
         End Sub
     End Class
 
@@ -400,9 +406,14 @@ Namespace XtraEditors
             Dim cl = DirectCast(Inner, CheckedListBox)
             Dim rows = Properties.Rows()
             Dim chosen = If(value Is Nothing, New String() {}, value.ToString().Split(","c).Select(Function(x) x.Trim()).ToArray())
-            cl.Items.Clear()
-            For Each r In rows
-                cl.Items.Add(Properties.TextOf(r), chosen.Contains(Convert.ToString(Properties.ValueOf(r))))
+            Dim texts = rows.Cast(Of Object)().Select(Function(r) Properties.TextOf(r)).ToArray()
+            If Not texts.SequenceEqual(cl.Items.Cast(Of String)()) Then
+                cl.Items.Clear()
+                cl.Items.AddRange(texts)
+            End If
+            For i = 0 To rows.Count - 1
+                Dim isOn = chosen.Contains(Convert.ToString(Properties.ValueOf(rows(i))))
+                If cl.GetItemChecked(i) <> isOn Then cl.SetItemChecked(i, isOn)
             Next
         End Sub
     End Class
