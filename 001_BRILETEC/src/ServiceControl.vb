@@ -32,12 +32,11 @@ Public Class ServiceControl
             Return _sc.ServiceName
         End Get
         Set(value As String)
+            ' Mono's ServiceController keeps the name and then throws NotImplementedException (no
+            ' service control); refreshService then finds no service and says so.
             Try
                 _sc.ServiceName = value
-            Catch ex As Exception
-                ' Mono has no service control: the control stays inactive and says what it answered.
-                _refreshfail = True
-                barStatus.Text = value & " " & ex.Message
+            Catch ex As NotImplementedException
             End Try
         End Set
     End Property
