@@ -115,6 +115,17 @@ Public Class TestHost
         Next
     End Sub
 
+    Public Shared Function CanConnect(port As Integer) As Boolean
+        Try
+            Using c As New Sockets.TcpClient()
+                c.Connect("127.0.0.1", port)
+                Return True
+            End Using
+        Catch ex As Sockets.SocketException
+            Return False
+        End Try
+    End Function
+
     Public Shared Function LogText() As String
         Dim f = SULogic.Logging.UpgradeLogger.Inst.GetChangingFileName(Now)
         Using fs As New FileStream(f, FileMode.Open, FileAccess.Read, FileShare.ReadWrite), sr As New StreamReader(fs)
