@@ -165,38 +165,51 @@ Public Class FormsTests
         End Sub
     End Class
 
-    <Fact>
-    Public Sub CommandLine_WithWindow_NoticeThenProgressWhichClosesAtTheEnd()
-        Dim src = TestHost.MakeSource()
-        Dim di = TestHost.Dinfo("Demo", src, TestHost.NewFolder())
-        Save(TestHost.Downstream(TestHost.FreePort()), di)
-        Dim srv = TestHost.StartServer(ServerUploadSettings.Current, di, New SlowParent)
-        DirectoryPathInfo.Current = Nothing
+    ''' <summary>
+    ''' Runs the command line's window path for appname, answering the notice and any message box,
+    ''' and returns what was seen: "notice", "progress", each message box's caption, and the bar and file
+    ''' label as the progress window closed.
+    ''' </summary>
+    Private Shared Function ShowProgress(appname As String) As List(Of String)
         Dim seen As New List(Of String)
         Dim t As New Timer With {.Interval = 20}
         AddHandler t.Tick, Sub()
                                For Each f In Application.OpenForms.Cast(Of Form).ToList()
-                                   If TypeOf f Is Upgrader.frmMessageBox AndAlso f.Visible Then
-                                       seen.Add("notice")
-                                       f.DialogResult = DialogResult.OK
-                                   ElseIf TypeOf f Is Upgrader.frmProgress AndAlso Not seen.Contains("progress") Then
+                                   If TypeOf f Is Upgrader.frmProgress Then
+                                       If seen.Contains("progress") Then Continue For
                                        seen.Add("progress")
                                        AddHandler f.FormClosing, Sub()
                                                                      Dim bar = CType(f.Controls.Find("ProgressBar1", True)(0), ProgressBar)
                                                                      seen.Add(bar.Value & "/" & bar.Maximum & " " & f.Controls.Find("lbfileName", True)(0).Text)
                                                                  End Sub
+                                   ElseIf f.Visible AndAlso f.Modal Then
+                                       seen.Add(If(TypeOf f Is Upgrader.frmMessageBox, "notice", f.Text))
+                                       f.DialogResult = DialogResult.OK
                                    End If
                                Next
                            End Sub
         t.Start()
         Try
-            Dim args = ProcessStarter.StartupArguments.GetArguments({"Demo", "True", "x"}, Logging.UpgradeLogger.Inst)
-            Call New Upgrader.ProgressShower().ShowProgress(args, False)
+            Call New Upgrader.ProgressShower().ShowProgress(ProcessStarter.StartupArguments.GetArguments({appname, "True", "x"}, Nothing), False)
         Finally
             t.Stop()
+        End Try
+        Return seen
+    End Function
+
+    <Fact>
+    Public Sub CommandLine_WithWindow_NoticeThenProgressWhichClosesAtTheEnd_OrAMessage()
+        Dim src = TestHost.MakeSource()
+        Dim di = TestHost.Dinfo("Demo", src, TestHost.NewFolder())
+        Save(TestHost.Downstream(TestHost.FreePort()), di)
+        Dim srv = TestHost.StartServer(ServerUploadSettings.Current, di, New SlowParent)
+        DirectoryPathInfo.Current = Nothing
+        Try
+            Assert.Equal({"notice", "progress", "100/100 Uploading f70000.dll"}, ShowProgress("Demo"))
+            TestHost.AssertSameFiles(src, di.DirectoryList(0).TestDirectoryPath)
+            Assert.Equal({"notice", "progress", "Upgrading AnalyseMe", "0/100 File Name"}, ShowProgress("AnalyseMe"))
+        Finally
             srv.CloseandShutdown()
         End Try
-        Assert.Equal({"notice", "progress", "100/100 Uploading f70000.dll"}, seen)
-        TestHost.AssertSameFiles(src, di.DirectoryList(0).TestDirectoryPath)
     End Sub
 End Class
