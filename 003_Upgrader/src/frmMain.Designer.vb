@@ -293,6 +293,7 @@ Partial Class frmMain
         Me.ClientSize = New System.Drawing.Size(1160, 590)
         Me.Controls.Add(Me.RibbonControl1)
         Me.IsMdiContainer = True
+        Me.KeyPreview = True
         Me.Name = "frmMain"
         Me.WindowState = System.Windows.Forms.FormWindowState.Maximized
         CType(Me.RibbonControl1, System.ComponentModel.ISupportInitialize).EndInit()

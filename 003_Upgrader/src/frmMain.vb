@@ -211,9 +211,11 @@ Public Class frmMain
     Private Sub frmMain_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
 
-        ' Nothing sets it back, so the Debug page stays visible until the window is reopened.
+        ' Nothing sets it back, so the Debug page stays visible until the window is reopened. The
+        ' page headers, hidden at start, are shown with it so the page can be chosen.
         If e.Control AndAlso e.KeyCode = Keys.S Then
             rpdebug.Visible = True
+            RibbonControl1.ShowPageHeadersMode = DevExpress.XtraBars.Ribbon.ShowPageHeadersMode.Show
         End If
 
     End Sub

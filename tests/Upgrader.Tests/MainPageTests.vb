@@ -17,6 +17,7 @@ Public Class MainPageTests
             Assert.False(f.rpdebug.Visible)
             GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Control Or Keys.S)})
             Assert.True(f.rpdebug.Visible)
+            Assert.Equal(DevExpress.XtraBars.Ribbon.ShowPageHeadersMode.Show, f.RibbonControl1.ShowPageHeadersMode)
             f.Close()
         End Using
     End Sub

@@ -20,6 +20,7 @@ Public Class Reg
         End Get
         Set(value As String)
             WriteString(value)
+            OnValueChanged()
         End Set
     End Property
 End Class
