@@ -43,6 +43,11 @@ Public Class SqlServiceTests
         o1.Status = 7
         Ok(os.SaveObject(o1))
         Assert.Equal(7, os.GetOneByPk(o1.PrimaryKey).Status)
+        Dim upd = New Order().SqlData
+        upd.OuterJoin("Customer").Where("Name", "Bob")
+        upd.AddUpdate("Status", 8)
+        Ok(os.PerformActionQuery(upd, SqlObject.JoinInfo.queryTypes.Update))
+        Assert.Equal(8, os.GetOneByParent("Customer", bob).Status)
 
         Dim serr As String = ""
         Dim note = New TableBuilder("Orders").Addcolumn("Note", SqlDbType.VarChar, True, 200)
@@ -55,6 +60,6 @@ Public Class SqlServiceTests
         Dim del = New Order().SqlData
         del.Where("Status", 1)
         Ok(os.PerformActionQuery(del, SqlObject.JoinInfo.queryTypes.Delete))
-        Assert.Equal({2}, os.GetAll().Select(Function(o) o.Status))
+        Assert.Equal({2, 8}, os.GetAll().Select(Function(o) o.Status))
     End Sub
 End Class
