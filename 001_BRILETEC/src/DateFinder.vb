@@ -81,6 +81,7 @@ Public Class DateFinder
                         ._PeriodHolder.BarStartDay.Tag = pi.sdt
                         ._PeriodHolder.BarPeriodTimes.Caption = "One " & .GetPeriodname(pi.Interval)
                         ._PeriodHolder.BarPeriodTimes.Tag = pi.Interval
+                        .setNextButton(pi.Interval)
                     Else
                         ' Saved period info without a start day restores the Today entry, but
                         ' BarPeriodTimes.Tag stays unset.
@@ -272,6 +273,7 @@ Public Class DateFinder
         Dim di As DateInterval = CInt(bbi.Tag)
         _PeriodHolder.BarPeriodTimes.Caption = bbi.Caption
         _PeriodHolder.BarPeriodTimes.Tag = di
+        setNextButton(di)
         Dim rd = CType(ReportDatesBindingSource.DataSource, ReportDates)
         ReportDatesBindingSource.EndEdit()
         rd.SetInterval(di, 1)
