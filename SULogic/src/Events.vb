@@ -8,7 +8,8 @@ Imports System.Threading
 Public Module Events
 
     ''' <summary>
-    ''' Sets the event named appname and says in a message box whether anything was waiting on it.
+    ''' Says in a message box whether anything waits on the event named appname and, if so, sets it
+    ''' once the box is closed (a window closing on the event could not close behind a modal box).
     ''' </summary>
     Public Sub SetEventWaitHandleMsgbox(ByVal appname As String)
         Dim created As Boolean
@@ -16,8 +17,8 @@ Public Module Events
             If created Then
                 MsgBox("No running " & appname & " waits on its event.")
             Else
+                MsgBox("A running " & appname & " waits on its event: OK sets it.")
                 ev.Set()
-                MsgBox("Event set for " & appname & ".")
             End If
         End Using
     End Sub

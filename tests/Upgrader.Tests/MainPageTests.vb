@@ -9,17 +9,28 @@ Public Class MainPageTests
     Inherits SettingsTest
 
     <Fact>
-    Public Sub Start_ShowsVersion_AndCtrlSShowsDebugPage()
-        Using f As New Upgrader.frmMain
-            f.Show()
-            Application.DoEvents()
-            Assert.StartsWith("Version ", f.barVersion.Caption)
-            Assert.False(f.rpdebug.Visible)
-            GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Control Or Keys.S)})
-            Assert.True(f.rpdebug.Visible)
-            Assert.Equal(DevExpress.XtraBars.Ribbon.ShowPageHeadersMode.Show, f.RibbonControl1.ShowPageHeadersMode)
-            f.Close()
+    Public Sub Start_ShowsVersion_CtrlSShowsDebugPage_AndItsEventClosesIt()
+        Dim f As New Upgrader.frmMain
+        Dim closed As Boolean
+        AddHandler f.FormClosed, Sub() closed = True
+        f.Show()
+        Application.DoEvents()
+        Assert.StartsWith("Version ", f.barVersion.Caption)
+        Assert.False(f.rpdebug.Visible)
+        GetType(Form).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.Control Or Keys.S)})
+        Assert.True(f.rpdebug.Visible)
+        Assert.Equal(DevExpress.XtraBars.Ribbon.ShowPageHeadersMode.Show, f.RibbonControl1.ShowPageHeadersMode)
+        ' Test Event on an application named as the Upgrader closes this window.
+        Threading.Thread.Sleep(300)
+        Using answer As New DialogAnswerer
+            Events.SetEventWaitHandleMsgbox("Upgrader")
         End Using
+        Dim t = Now
+        While Not closed AndAlso (Now - t).TotalSeconds < 5
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        Assert.True(closed)
     End Sub
 
     <Fact>
