@@ -36,6 +36,11 @@ Public Class FileServer
         MyBase.Init(ServerUploadSettings.Current, If(logger, Logging.UpgradeLogger.Inst))
     End Sub
 
+    Public Shadows Sub ConnectandStart()
+        LogAlways("listening on " & _settings.IPAddress & ":" & _settings.Port)
+        MyBase.ConnectandStart()
+    End Sub
+
     Public Overrides Sub CloseandShutdown()
         If IsConnected Then LogAlways("stopping")
         MyBase.CloseandShutdown()
