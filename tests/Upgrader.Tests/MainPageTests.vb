@@ -64,6 +64,12 @@ Public Class MainPageTests
                 CType(fe.StringWrapperBindingSource.DataSource, List(Of CR.StringWrapper))(0).StrValue = ".dll"
                 fe.barSave.PerformClick()
             End Using
+            Using fs As New Upgrader.frmExcludeFileStartnames(df)
+                fs.Show()
+                fs.barAddfile.PerformClick()
+                CType(fs.StringWrapperBindingSource.DataSource, List(Of CR.StringWrapper))(0).StrValue = "log"
+                fs.barSave.PerformClick()
+            End Using
             df.AllExcludeFilesList = New List(Of String) From {"a.cfg", "b.cfg"}
             Using fx As New Upgrader.frmExludedfiles(df)
                 fx.Show()
@@ -75,6 +81,7 @@ Public Class MainPageTests
         Assert.Equal("App", back.ApplicationName)
         Assert.Equal(appdir, back.FileDirectory)
         Assert.Equal({".dll"}, back.Extensions)
+        Assert.Equal({"log"}, back.ExclusionList)
         Assert.Equal({"a.cfg", "b.cfg"}, back.AllExcludeFilesList)
     End Sub
 
