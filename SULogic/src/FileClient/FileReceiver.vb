@@ -8,10 +8,12 @@ Partial Public Class FileReceiver
     ''' </summary>
     Public Class FileBytes
         Private _filelength As Long
-        Private _data As New Bytes.EncryptedBa
+        Private _data As Bytes.EncryptedBa
+        Private _received As Long
 
         Public Sub New(ByVal filelength As Long)
             _filelength = filelength
+            _data = New Bytes.EncryptedBa(New Byte(CInt(filelength) - 1) {})
         End Sub
 
         Public ReadOnly Property FileLength As Long
@@ -22,13 +24,13 @@ Partial Public Class FileReceiver
 
         Public ReadOnly Property Received As Long
             Get
-                Return _data.Length
+                Return _received
             End Get
         End Property
 
         Public ReadOnly Property IsComplete As Boolean
             Get
-                Return _data.Length >= _filelength
+                Return _received >= _filelength
             End Get
         End Property
 
@@ -43,8 +45,9 @@ Partial Public Class FileReceiver
         ''' returned (and left in Surplus) for whatever follows.
         ''' </summary>
         Public Function HandleBa(ByVal ba As Bytes.EncryptedBa, ByVal len As Integer) As Bytes.EncryptedBa
-            Dim take = CInt(Math.Min(Math.Max(_filelength - _data.Length, 0), len))
-            If take > 0 Then _data.Append(ba.GetBuffAt(0, take))
+            Dim take = CInt(Math.Min(Math.Max(_filelength - _received, 0), len))
+            If take > 0 Then Array.Copy(ba.Buff, 0, _data.Buff, _received, take)
+            _received += take
             If len > take Then
                 _Surplus = New Bytes.EncryptedBa(ba.GetBuffAt(take, len - take))
             Else
