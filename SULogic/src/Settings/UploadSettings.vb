@@ -11,7 +11,7 @@ Public Class ServerUploadSettings
 
     Public Property Port As Integer = 9050 Implements TordeLix.SycroSocket.ISettings.Port
     Public Property IPAddress As String = "127.0.0.1" Implements TordeLix.SycroSocket.ISettings.IPAddress
-    Public Property Receivebuflen As Integer = 8192 Implements TordeLix.SycroSocket.ISettings.Receivebuflen
+    Public Property Receivebuflen As Integer = 4096 Implements TordeLix.SycroSocket.ISettings.Receivebuflen
     Public Property Name As String = "Upgrader Server" Implements TordeLix.SycroSocket.ISettings.Name
     Public Property RunServiceAsServer As Boolean
     Public Property RegistrationServerPort As Integer = 9052
@@ -58,7 +58,7 @@ Public Class ClientUploadsettings
 
     Public Property Port As Integer = 9051 Implements TordeLix.SycroSocket.ISettings.Port
     Public Property IPAddress As String = "127.0.0.1" Implements TordeLix.SycroSocket.ISettings.IPAddress
-    Public Property Receivebuflen As Integer = 8192 Implements TordeLix.SycroSocket.ISettings.Receivebuflen
+    Public Property Receivebuflen As Integer = 4096 Implements TordeLix.SycroSocket.ISettings.Receivebuflen
     Public Property Name As String = "Upgrader Client" Implements TordeLix.SycroSocket.ISettings.Name
     Public Property RunServiceAsClient As Boolean
     Public Property SecondsBetweenUploads As Integer = 60
