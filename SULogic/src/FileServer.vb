@@ -36,7 +36,15 @@ Public Class FileServer
         MyBase.Init(ServerUploadSettings.Current, If(logger, Logging.UpgradeLogger.Inst))
     End Sub
 
+    ''' <summary>
+    ''' A second Start while listening is only logged: a second bind would fail and leave the
+    ''' listener without its running flag, so that Stop could no longer close it.
+    ''' </summary>
     Public Shadows Sub ConnectandStart()
+        If IsConnected Then
+            LogAlways("already listening on " & _settings.IPAddress & ":" & _settings.Port)
+            Exit Sub
+        End If
         LogAlways("listening on " & _settings.IPAddress & ":" & _settings.Port)
         MyBase.ConnectandStart()
     End Sub

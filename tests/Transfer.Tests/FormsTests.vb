@@ -67,6 +67,8 @@ Public Class FormsTests
         f.Show()
         Click(f, "barStart")
         Assert.True(WaitFor(Function() TestHost.CanConnect(port)))
+        Click(f, "barStart")
+        Assert.Contains("already listening", Lines(f))
         Click(f, "barStop")
         Assert.True(WaitFor(Function() Not TestHost.CanConnect(port)))
         Click(f, "barStart")
