@@ -35,11 +35,6 @@ Public Class GridContextTests
         Return f
     End Function
 
-    Friend Shared Function ShowMenu(gv As GridView, rowHandle As Integer) As DevExpress.Utils.Menu.DXPopupMenu
-        Dim raise = GetType(GridView).GetMethod("RaisePopupMenuShowing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Return DirectCast(raise.Invoke(gv, {rowHandle, True}), DevExpress.Utils.Menu.DXPopupMenu)
-    End Function
-
     <Fact>
     Public Sub GridViewcontext_ButtonsFollowFocus_MenuMirrorsThem_GetobjectGivesClickedRow()
         Dim rows As New List(Of Row) From {New Row With {.Name = "a"}, New Row With {.Name = "b"}, New Row With {.Name = "c", .NoDelete = True}}
@@ -62,13 +57,13 @@ Public Class GridContextTests
             Assert.Same(rows(1), clicked)
 
             ' The menu over row 0 names row 0, and its Edit entry acts on that row, not the focused one.
-            Dim menu = ShowMenu(gv, 0)
+            Dim menu = gv.RaisePopupMenuShowing(0, True)
             Assert.Equal({"Add", "Edit a", "Delete  a"}, menu.Items.Select(Function(m) m.Caption).ToArray())
-            GetType(DevExpress.Utils.Menu.DXMenuItem).GetMethod("RaiseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(menu.Items(1), Nothing)
+            menu.Items(1).RaiseClick()
             Assert.Same(rows(0), clicked)
 
             ' Row c refuses the delete button: the menu leaves it out, and focusing c disables it.
-            Assert.Equal({"Add", "Edit c"}, ShowMenu(gv, 2).Items.Select(Function(m) m.Caption).ToArray())
+            Assert.Equal({"Add", "Edit c"}, gv.RaisePopupMenuShowing(2, True).Items.Select(Function(m) m.Caption).ToArray())
             gv.FocusedRowHandle = 2
             Assert.False(del.Enabled)
             Assert.True(edit.Enabled)
