@@ -61,6 +61,7 @@ Public Class GridFormTests
             Assert.Equal("Add New Job", h.Add.Caption)
             Assert.Equal("Delete a", h.Del.Caption)
             Assert.False(h.Frm.ControlBox)
+            Assert.Equal({"Early", "Late Night"}, Shown(CType(h.Gv.Columns("Shift").ColumnEdit, DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit)))
 
             h.Add.PerformClick()
             Assert.Equal(3, svc.Items.Count)
@@ -78,6 +79,26 @@ Public Class GridFormTests
             h.Del.PerformClick()
             Assert.Same(a, svc.Deleted.Single())
             Assert.Equal({"b", "c"}, svc.Items.Select(Function(j) j.Name))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FormGridH_Delete_RefusedKeepsTheRecord_ConfirmedDeletesIt()
+        Dim svc As New JobService("a", "b"), h As New GridHost
+        Using frm = h.Frm, answer As New DialogAnswerer
+            Dim fg As New GridForm.FormGridH(Of Job)(h, svc)
+            fg.Load()
+            svc.Answer = New CR.NMAllowDelete("in use")
+            h.Del.PerformClick()
+            Assert.Single(answer.Captions)
+            Assert.Empty(svc.Deleted)
+            Assert.Equal(2, svc.Items.Count)
+
+            svc.Answer = New CR.NMAllowDelete With {.letuserchoose = True, .Serror = "Delete a?"}
+            h.Del.PerformClick()
+            Assert.Equal(2, answer.Captions.Count)
+            Assert.Equal("a", svc.Deleted.Single().Name)
+            Assert.Equal({"b"}, svc.Items.Select(Function(j) j.Name))
         End Using
     End Sub
 

@@ -81,8 +81,9 @@ Public Class JobService
             Items.Add(New Job With {.PrimaryKey = Items.Count + 1, .Name = n})
         Next
     End Sub
+    Public Answer As New CR.NMAllowDelete
     Public Function AllowDelete(obj As Job) As CR.NMAllowDelete Implements CR.IService(Of Job).AllowDelete
-        Return New CR.NMAllowDelete
+        Return Answer
     End Function
     Public Function SaveObject(obj As Job) As Boolean Implements CR.IService(Of Job).SaveObject
         Saved.Add(obj)
