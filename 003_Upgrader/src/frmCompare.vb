@@ -30,7 +30,7 @@ Public Class frmCompare
         If diag.ShowDialog = Windows.Forms.DialogResult.OK Then
             FD.FileName1 = diag.FileName
         End If
-        DataLayoutControl1.Refresh()
+        BteAndFileFunctions_FilediffsBindingSource.ResetBindings(False)
     End Sub
 
     Private Sub bardelete_ItemClick(sender As Object, e As ItemClickEventArgs) Handles barAddfile2.ItemClick
@@ -45,7 +45,7 @@ Public Class frmCompare
         If diag.ShowDialog = Windows.Forms.DialogResult.OK Then
             FD.FileName2 = diag.FileName
         End If
-        DataLayoutControl1.Refresh()
+        BteAndFileFunctions_FilediffsBindingSource.ResetBindings(False)
     End Sub
 
     Private ReadOnly Property FD As SULogic.BteAndFileFunctions.Filediffs
@@ -55,8 +55,8 @@ Public Class frmCompare
     End Property
 
     Private Sub BarButtonItem1_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bargetResult.ItemClick
-        ' Runs on whatever names FD holds; the refresh after it repaints the bound fields.
+        ' Runs on whatever names FD holds; the reset after it shows the results in the bound fields.
         Me.FD.GetResults()
-        DataLayoutControl1.Refresh()
+        BteAndFileFunctions_FilediffsBindingSource.ResetBindings(False)
     End Sub
 End Class

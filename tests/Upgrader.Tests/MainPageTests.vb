@@ -92,24 +92,35 @@ Public Class MainPageTests
         Directory.CreateDirectory(dst)
         File.WriteAllText(Path.Combine(src, "a.txt"), "new")
         File.WriteAllText(Path.Combine(src, DirectoryPathInfo.DirectoryFiles.PreviousFolderName, "a.txt"), "old")
-        Using f As New Upgrader.frmUpgraderDirectories, answer As New DialogAnswerer
+        Using f As New Upgrader.frmUpgraderDirectories
             f.Show()
             Dim di = CType(Field(f, "_di"), DirectoryPathInfo)
             di.Upgrader.FileDirectory = src
             di.Upgrader.TestDirectoryPath = dst
             f.barcopytotest.PerformClick()
             Assert.Equal("new", File.ReadAllText(Path.Combine(dst, "a.txt")))
-            f.BarRevert.PerformClick()
-            Assert.Equal("old", File.ReadAllText(Path.Combine(src, "a.txt")))
-            Using c As New Upgrader.frmCompare(di.Upgrader)
-                c.Show()
-                Dim fd = CType(c.BteAndFileFunctions_FilediffsBindingSource.DataSource, BteAndFileFunctions.Filediffs)
-                fd.FileName1 = Path.Combine(src, "a.txt")
-                fd.FileName2 = Path.Combine(dst, "a.txt")
-                c.bargetResult.PerformClick()
-                Assert.Equal("files differ at byte 0", fd.ErrorCompare)
-                Assert.Equal("6F-6C-64", fd.checkbyts1)
+            Using answer As New DialogAnswerer
+                f.BarRevert.PerformClick()
             End Using
+            Assert.Equal("old", File.ReadAllText(Path.Combine(src, "a.txt")))
+            ' Check Files opens frmCompare modally; the comparison is made inside it.
+            Dim result As String = Nothing
+            Dim tm As New Timer With {.Interval = 200}
+            AddHandler tm.Tick, Sub()
+                                    Dim c = Application.OpenForms.OfType(Of Upgrader.frmCompare).FirstOrDefault()
+                                    If c Is Nothing Then Return
+                                    tm.Stop()
+                                    Dim fd = CType(c.BteAndFileFunctions_FilediffsBindingSource.DataSource, BteAndFileFunctions.Filediffs)
+                                    fd.FileName1 = Path.Combine(src, "a.txt")
+                                    fd.FileName2 = Path.Combine(dst, "a.txt")
+                                    c.bargetResult.PerformClick()
+                                    result = CStr(c.ErrorCompareTextEdit.EditValue) & "|" & CStr(c.checkbyts1TextEdit.EditValue)
+                                    c.barexit.PerformClick()
+                                End Sub
+            tm.Start()
+            f.barcheck.PerformClick()
+            tm.Dispose()
+            Assert.Equal("files differ at byte 0|6F-6C-64", result)
             f.barSave.PerformClick()
         End Using
         Assert.Equal(dst, DirectoryPathInfo.Deserialise().Upgrader.TestDirectoryPath)
