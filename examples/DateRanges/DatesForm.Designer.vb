@@ -22,6 +22,7 @@ Partial Class DatesForm
         Me.barDates = New DevExpress.XtraBars.Bar()
         Me.barReports = New DevExpress.XtraBars.Bar()
         Me.barStatus = New DevExpress.XtraBars.Bar()
+        Me.barReportStatus = New DevExpress.XtraBars.Bar()
         Me.barPeriod = New DevExpress.XtraBars.BarSubItem()
         Me.barFromDay = New DevExpress.XtraBars.BarSubItem()
         Me.barReportPeriod = New DevExpress.XtraBars.BarSubItem()
@@ -38,7 +39,7 @@ Partial Class DatesForm
         '
         'BarManager1
         '
-        Me.BarManager1.Bars.AddRange(New DevExpress.XtraBars.Bar() {Me.barDates, Me.barReports, Me.barStatus})
+        Me.BarManager1.Bars.AddRange(New DevExpress.XtraBars.Bar() {Me.barDates, Me.barReports, Me.barStatus, Me.barReportStatus})
         Me.BarManager1.DockControls.Add(Me.barDockControlTop)
         Me.BarManager1.DockControls.Add(Me.barDockControlBottom)
         Me.BarManager1.Form = Me
@@ -64,8 +65,16 @@ Partial Class DatesForm
         '
         Me.barStatus.BarName = "Status"
         Me.barStatus.DockStyle = DevExpress.XtraBars.BarDockStyle.Bottom
-        Me.barStatus.LinksPersistInfo.AddRange(New DevExpress.XtraBars.LinkPersistInfo() {New DevExpress.XtraBars.LinkPersistInfo(Me.barRange), New DevExpress.XtraBars.LinkPersistInfo(Me.barReport)})
+        Me.barStatus.LinksPersistInfo.AddRange(New DevExpress.XtraBars.LinkPersistInfo() {New DevExpress.XtraBars.LinkPersistInfo(Me.barRange)})
         Me.barStatus.Text = "Status"
+        '
+        'barReportStatus
+        '
+        Me.barReportStatus.BarName = "Report"
+        Me.barReportStatus.DockRow = 1
+        Me.barReportStatus.DockStyle = DevExpress.XtraBars.BarDockStyle.Bottom
+        Me.barReportStatus.LinksPersistInfo.AddRange(New DevExpress.XtraBars.LinkPersistInfo() {New DevExpress.XtraBars.LinkPersistInfo(Me.barReport)})
+        Me.barReportStatus.Text = "Report"
         '
         'menus and buttons
         '
@@ -117,6 +126,7 @@ Partial Class DatesForm
     Friend WithEvents barDates As DevExpress.XtraBars.Bar
     Friend WithEvents barReports As DevExpress.XtraBars.Bar
     Friend WithEvents barStatus As DevExpress.XtraBars.Bar
+    Friend WithEvents barReportStatus As DevExpress.XtraBars.Bar
     Friend WithEvents barPeriod As DevExpress.XtraBars.BarSubItem
     Friend WithEvents barFromDay As DevExpress.XtraBars.BarSubItem
     Friend WithEvents barReportPeriod As DevExpress.XtraBars.BarSubItem

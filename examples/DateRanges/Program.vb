@@ -5,8 +5,9 @@
 Module Program
     Sub Main()
         Application.EnableVisualStyles()
-        ' DateFinder keeps its dates in this folder; DateControl keeps StartEndTimes.xml in the
-        ' working directory.
+        ' DateControl keeps StartEndTimes.xml in the working directory, and DateFinder its dates in
+        ' the folder given here: both beside the program.
+        Environment.CurrentDirectory = Application.StartupPath
         BRILETEC.DateFinder.SetSerialPath(IO.Path.Combine(Application.StartupPath, "DateFinder"))
         Application.Run(New DatesForm)
     End Sub
