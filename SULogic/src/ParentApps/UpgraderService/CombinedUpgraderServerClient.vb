@@ -59,7 +59,10 @@ Public Class CombinedUpgraderServerClient
 
     Protected Overrides Sub ThreadFunctions()
         Dim dinfo = DirectoryPathInfo.Current
-        If dinfo Is Nothing Then Exit Sub
+        If dinfo Is Nothing Then
+            _client.LogAlways("Upstream: no application directory settings to fetch")
+            Exit Sub
+        End If
         Dim names As New List(Of String) From {""}
         names.AddRange(dinfo.DirectoryList.Select(Function(d) d.ApplicationName))
         For Each appname In names
