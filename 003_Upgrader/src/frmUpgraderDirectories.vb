@@ -15,6 +15,7 @@ Public Class frmUpgraderDirectories
         If _result = DialogResult.OK Then
 
             Directbase.FileDirectory = _fileDialog.SelectedPath
+            DirectoryPathInfo_DirectoryBaseBindingSource.ResetBindings(False)
 
         End If
     End Sub
@@ -56,6 +57,7 @@ Public Class frmUpgraderDirectories
         If _result = DialogResult.OK Then
 
             Directbase.SetFilwithversion(_fileDialog.FileName)
+            DirectoryPathInfo_DirectoryBaseBindingSource.ResetBindings(False)
 
         End If
 
@@ -170,6 +172,7 @@ Public Class frmUpgraderDirectories
         If _result = DialogResult.OK Then
 
             Directbase.TestDirectoryPath = _fileDialog.SelectedPath
+            DirectoryPathInfo_DirectoryBaseBindingSource.ResetBindings(False)
 
         End If
     End Sub
