@@ -4,8 +4,9 @@
 set -u
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
-# Mono keeps LocalMachine under /etc/mono/registry, writable by root only: elsewhere use a folder of the run.
-[ -w /etc/mono/registry ] || [ -n "${MONO_REGISTRY_PATH:-}" ] || export MONO_REGISTRY_PATH=$(mktemp -d)
+# The tests write the registry: give them a registry folder of their own (Mono keeps LocalMachine there too),
+# so no run leaves values in the machine's /etc/mono/registry.
+export MONO_REGISTRY_PATH=$(mktemp -d)
 dotnet build Upgrader.slnx -c Release -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 dlls=$(ls tests/*/bin/Release/*.Tests.dll)

@@ -284,15 +284,11 @@ Namespace XtraBars
     Public Class BarStaticItem
         Inherits BarItem
 
+        ''' <summary>Kept as set; the label sizes itself to its caption.</summary>
         Public Property Width As Integer
 
         Friend Overrides Function CreateViewCore(inMenu As Boolean) As ToolStripItem
-            Dim l As New ToolStripLabel()
-            If Width > 0 Then
-                l.AutoSize = False
-                l.Width = Width
-            End If
-            Return l
+            Return New ToolStripLabel()
         End Function
     End Class
 
