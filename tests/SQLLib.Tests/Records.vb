@@ -1,17 +1,29 @@
+Imports CR
 Imports SQLLib
 Imports SQLLib.ObjectBased
 
-' Record types the tests map, shaped as the library's callers declare theirs.
+' Record types the tests map, shaped as the library's callers declare theirs; SQLServer.Tests compiles this file too.
 
 Public Class Customer
     Inherits SqlObject
+    Implements INameObject
     Public Class lProp
         Inherits PropListBase
         Public Name As String = "Name"
         Public Orders As String = "Orders"
     End Class
-    Public Property Name As String
+    Public Property Name As String Implements INameObject.Name
     Public Property Orders As New List(Of Order)
+    Public ReadOnly Property NameProperty As String Implements INameObject.NameProperty
+        Get
+            Return "Name"
+        End Get
+    End Property
+    Public ReadOnly Property Caption As String Implements INameObject.Caption
+        Get
+            Return Name
+        End Get
+    End Property
     Public Overrides ReadOnly Property GetTableName As String
         Get
             Return "Customers"
@@ -57,59 +69,5 @@ Public MustInherit Class BPRecord
     End Sub
     Public Overrides Function GetDBObject(prop As BuilderProp) As Object
         Return prop.GetPropertyasDBval(Me)
-    End Function
-End Class
-
-Public Class Region
-    Inherits BPRecord
-    Public Class Holder
-        Inherits BPHolder
-        Public RName As New BuilderProp("RName")
-        Public Custs As New ListProp("Custs")
-        Public Sub New()
-            MyBase.New(GetType(Region))
-        End Sub
-    End Class
-    Public Property RName As String
-    Public Property Custs As List(Of Cust)
-    Public Overrides ReadOnly Property GetTableName As String
-        Get
-            Return "Regions"
-        End Get
-    End Property
-    Public Overrides ReadOnly Property PrimaryKeyName As String
-        Get
-            Return "RegionID"
-        End Get
-    End Property
-    Public Overrides Function GetNewBPholder() As BPHolder
-        Return New Holder
-    End Function
-End Class
-
-Public Class Cust
-    Inherits BPRecord
-    Public Class Holder
-        Inherits BPHolder
-        Public Name As New BuilderProp("Name")
-        Public Region As New ParentProp("Region")
-        Public Sub New()
-            MyBase.New(GetType(Cust))
-        End Sub
-    End Class
-    Public Property Name As String
-    Public Property Region As Region
-    Public Overrides ReadOnly Property GetTableName As String
-        Get
-            Return "Cust"
-        End Get
-    End Property
-    Public Overrides ReadOnly Property PrimaryKeyName As String
-        Get
-            Return "CustID"
-        End Get
-    End Property
-    Public Overrides Function GetNewBPholder() As BPHolder
-        Return New Holder
     End Function
 End Class

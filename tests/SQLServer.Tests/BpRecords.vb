@@ -2,20 +2,9 @@ Imports CR.Connections
 Imports SQLLib.ObjectBased
 Imports SQLLib.Serv
 
-' Bpobject records (a region and its customers) and the service DBFGen runs its commands through.
-
-Public MustInherit Class BPRecord
-    Inherits BPDRObject
-    Public Overrides Function GetvalueFromProperty(bp As BuilderProp) As Object
-        Return bp.PD.GetValue(Me)
-    End Function
-    Public Overrides Sub SetPropertyValue(bp As BuilderProp, obj As Object)
-        bp.PD.SetValue(Me, obj)
-    End Sub
-    Public Overrides Function GetDBObject(prop As BuilderProp) As Object
-        Return prop.GetPropertyasDBval(Me)
-    End Function
-End Class
+' Bpobject records (a region and its customers; BPRecord is in SQLLib.Tests' Records.vb) and the service DBFGen runs
+' its commands through. Region has no Custs list here, unlike SQLLib.Tests' one: DBFuncs.SaveObject would write it
+' as a column.
 
 Public Class Region
     Inherits BPRecord
