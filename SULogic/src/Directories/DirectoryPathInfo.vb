@@ -63,13 +63,7 @@ Public Class DirectoryPathInfo
     ''' serr is "" on success, else the reason the file was not written.
     ''' </summary>
     Public Sub Serialise(ByRef serr As String)
-        serr = ""
-        Try
-            Directory.CreateDirectory(UpgraderSettingsPath)
-            CR.General.XMLSerialiseHelper.SerailizetoFile(SettingsFile, Me, serr)
-        Catch ex As Exception
-            serr = ex.Message
-        End Try
+        serr = SettingsXml.Save(FileName, Me)
         If serr = "" Then Current = Me
     End Sub
 

@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' Downstream settings: where this machine's file server listens for site clients (the clients
 ''' connect to the same address and port). Kept as UpgraderServerSettings.xml.
@@ -25,9 +23,7 @@ Public Class ServerUploadSettings
     ''' The saved settings, or the defaults when none are saved; kept in Current.
     ''' </summary>
     Public Shared Function Deserialise() As ServerUploadSettings
-        Dim serr As String = ""
-        Current = CR.General.XMLSerialiseHelper.DeSerailize(Of ServerUploadSettings)(Path.Combine(DirectoryPathInfo.UpgraderSettingsPath, FileName), serr)
-        If Current Is Nothing Then Current = New ServerUploadSettings
+        Current = SettingsXml.Load(Of ServerUploadSettings)(FileName)
         Return Current
     End Function
 
@@ -35,13 +31,7 @@ Public Class ServerUploadSettings
     ''' Returns "" or the reason the file was not written.
     ''' </summary>
     Public Function Serialise() As String
-        Dim serr As String = ""
-        Try
-            Directory.CreateDirectory(DirectoryPathInfo.UpgraderSettingsPath)
-            CR.General.XMLSerialiseHelper.SerailizetoFile(Path.Combine(DirectoryPathInfo.UpgraderSettingsPath, FileName), Me, serr)
-        Catch ex As Exception
-            serr = ex.Message
-        End Try
+        Dim serr = SettingsXml.Save(FileName, Me)
         If serr = "" Then Current = Me
         Return serr
     End Function
@@ -68,20 +58,12 @@ Public Class ClientUploadsettings
     Public Shared Property Current As ClientUploadsettings
 
     Public Shared Function Deserialise() As ClientUploadsettings
-        Dim serr As String = ""
-        Current = CR.General.XMLSerialiseHelper.DeSerailize(Of ClientUploadsettings)(Path.Combine(DirectoryPathInfo.UpgraderSettingsPath, FileName), serr)
-        If Current Is Nothing Then Current = New ClientUploadsettings
+        Current = SettingsXml.Load(Of ClientUploadsettings)(FileName)
         Return Current
     End Function
 
     Public Function Serialise() As String
-        Dim serr As String = ""
-        Try
-            Directory.CreateDirectory(DirectoryPathInfo.UpgraderSettingsPath)
-            CR.General.XMLSerialiseHelper.SerailizetoFile(Path.Combine(DirectoryPathInfo.UpgraderSettingsPath, FileName), Me, serr)
-        Catch ex As Exception
-            serr = ex.Message
-        End Try
+        Dim serr = SettingsXml.Save(FileName, Me)
         If serr = "" Then Current = Me
         Return serr
     End Function
