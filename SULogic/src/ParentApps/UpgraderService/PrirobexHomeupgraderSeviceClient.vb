@@ -1,4 +1,3 @@
-Imports CR.Logging
 Imports SULogic.FileClient
 
 Namespace ParentApps.UpgraderService
@@ -8,20 +7,12 @@ Namespace ParentApps.UpgraderService
 ''' host may change after Init).
 ''' </summary>
 Public Class PrirobexHomeupgraderSeviceClient
-    Inherits FileClientApp
+    Inherits DownstreamClientApp
 
     Public ReadOnly Property FileClient As FileReceiver
         Get
             Return _client
         End Get
     End Property
-
-    Public Sub Init(gp As IGrandParent, formlogger As IFormLogger, dinfo As DirectoryPathInfo)
-        InitClient(gp, formlogger, Nothing, dinfo, Downstream())
-    End Sub
-
-    Public Sub ShutDownExternal()
-        StopClient()
-    End Sub
 End Class
 End Namespace
