@@ -7,53 +7,16 @@ Imports DevExpress.XtraGrid.Views.Grid
 ' The grid and edit-form controllers over a service that the host hands in.
 Public Class GridFormTests
 
-    ' A grid form as a designer would lay it out: columns, bars and a binding source.
-    Public Class GridHost
-        Implements GridForm.IGridForm, Redesign.IGridViewForm
-        Public ReadOnly Frm As New Form, Bs As New BindingSource, Gc As New GridControl With {.Dock = DockStyle.Fill}
-        Public ReadOnly Gv As New GridView(Gc), Add As New BarButtonItem, Del As New BarButtonItem
-        Public Sub New()
-            Gv.Columns.AddRange({New GridColumn With {.FieldName = "Name", .Visible = True, .VisibleIndex = 0},
-                                 New GridColumn With {.FieldName = "Shift", .Visible = True, .VisibleIndex = 1, .ColumnEdit = New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit},
-                                 New GridColumn With {.FieldName = "Helpers", .Visible = True, .VisibleIndex = 2, .ColumnEdit = New DevExpress.XtraEditors.Repository.RepositoryItemCheckedComboBoxEdit}})
-            Gc.DataSource = Bs
-            Frm.Controls.Add(Gc)
-            Frm.Show()
-        End Sub
-        ' Types a value into a cell of the grid, as a user would.
-        Public Sub Type(row As Integer, col As Integer, value As Object)
-            DirectCast(Gc.Controls(0), DataGridView).Rows(row).Cells(col).Value = value
-        End Sub
-        Public ReadOnly Property DeleteButton As BarButtonItem Implements GridForm.IGridForm.DeleteButton, Redesign.IGridViewForm.DeleteBar
-            Get
-                Return Del
-            End Get
-        End Property
-        Public ReadOnly Property AddButton As BarButtonItem Implements GridForm.IGridForm.AddButton, Redesign.IGridViewForm.AddBar
-            Get
-                Return Add
-            End Get
-        End Property
-        Public ReadOnly Property GridView As GridView Implements GridForm.IGridForm.GridView
-            Get
-                Return Gv
-            End Get
-        End Property
-        Public ReadOnly Property BindingSource As BindingSource Implements GridForm.IGridForm.BindingSource, Redesign.IGridViewForm.BindingSource
-            Get
-                Return Bs
-            End Get
-        End Property
-        Public ReadOnly Property Form As Form Implements GridForm.IGridForm.Form
-            Get
-                Return Frm
-            End Get
-        End Property
-    End Class
+    ' The Job grid: a name, a lookup of shifts and a checked combo of helpers.
+    Private Shared Function JobGrid() As GridHost
+        Return New GridHost(New GridColumn With {.FieldName = "Name", .Visible = True, .VisibleIndex = 0},
+                            New GridColumn With {.FieldName = "Shift", .Visible = True, .VisibleIndex = 1, .ColumnEdit = New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit},
+                            New GridColumn With {.FieldName = "Helpers", .Visible = True, .VisibleIndex = 2, .ColumnEdit = New DevExpress.XtraEditors.Repository.RepositoryItemCheckedComboBoxEdit})
+    End Function
 
     <Fact>
     Public Sub FormGridH_LoadsAddsSavesValidEditsAndDeletes()
-        Dim svc As New JobService("a", "b"), h As New GridHost
+        Dim svc As New JobService("a", "b"), h = JobGrid()
         Using h.Frm
             Dim fg As New GridForm.FormGridH(Of Job)(h, svc)
             fg.Load()
@@ -84,7 +47,7 @@ Public Class GridFormTests
 
     <Fact>
     Public Sub FormGridH_Delete_RefusedKeepsTheRecord_ConfirmedDeletesIt()
-        Dim svc As New JobService("a", "b"), h As New GridHost
+        Dim svc As New JobService("a", "b"), h = JobGrid()
         Using frm = h.Frm, answer As New DialogAnswerer
             Dim fg As New GridForm.FormGridH(Of Job)(h, svc)
             fg.Load()
@@ -108,7 +71,7 @@ Public Class GridFormTests
 
     <Fact>
     Public Sub GridViewBuilder_FillsLookups_SavesValidEdits_Deletes()
-        Dim svc As New JobService("a", "b"), h As New GridHost
+        Dim svc As New JobService("a", "b"), h = JobGrid()
         Using h.Frm
             h.Bs.DataSource = svc.Items
             Dim gb As New Redesign.Grid.GridViewBuilder(Of Job)(h, h.Gv, svc)
@@ -205,26 +168,5 @@ Public Class GridFormTests
             Assert.Equal({"a2", "1, 2"}, {job.Name, job.Helpers})
             Assert.Equal(Shift.Late_Night, job.Shift)
         End Using
-    End Sub
-End Class
-
-' Closes each modal dialog (message box) as it opens and notes its caption.
-Public Class DialogAnswerer
-    Implements IDisposable
-    Private WithEvents _t As New Timer With {.Interval = 100}
-    Public ReadOnly Captions As New List(Of String)
-    Public Sub New()
-        _t.Start()
-    End Sub
-    Private Sub Tick(sender As Object, e As EventArgs) Handles _t.Tick
-        For Each f In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Modal AndAlso f.Visible Then
-                Captions.Add(f.Text)
-                f.DialogResult = DialogResult.OK
-            End If
-        Next
-    End Sub
-    Public Sub Dispose() Implements IDisposable.Dispose
-        _t.Dispose()
     End Sub
 End Class

@@ -36,51 +36,18 @@ Public Class GridFormTests
         _standIn = standIn
     End Sub
 
-    ''' <summary>A grid form and an edit dialog as a designer lays them out.</summary>
+    ''' <summary>A grid form (the name column) and an edit dialog as a designer lays them out.</summary>
     Private Class Host
-        Implements GridForm.IGridForm, Redesign.IGridViewForm, Redesign.IEditForm
-        Public ReadOnly Frm As New Form, Bs As New BindingSource, Gc As New GridControl
-        Public ReadOnly Gv As New GridView(Gc), Add As New BarButtonItem, Del As New BarButtonItem
+        Inherits GridHost
+        Implements Redesign.IEditForm
         Public ReadOnly Dialog As New Form, DialogBs As New BindingSource, SaveB As New BarButtonItem, ExitB As New BarButtonItem
         Public ReadOnly NameEdit As New DevExpress.XtraEditors.TextEdit, Group As New DevExpress.XtraLayout.LayoutControlGroup
         Public Sub New()
-            Gv.Columns.Add(New GridColumn With {.FieldName = "Name", .Visible = True, .VisibleIndex = 0})
-            Gc.DataSource = Bs
-            Frm.Controls.Add(Gc)
-            Frm.Show()
+            MyBase.New(New GridColumn With {.FieldName = "Name", .Visible = True, .VisibleIndex = 0})
             NameEdit.DataBindings.Add(New Binding("EditValue", DialogBs, "Name", True))
             Group.Items.Add(New DevExpress.XtraLayout.LayoutControlItem With {.Control = NameEdit})
             Dialog.Controls.Add(NameEdit)
         End Sub
-        ''' <summary>Types a name into a grid row, as a user would.</summary>
-        Public Sub Type(row As Integer, value As String)
-            DirectCast(Gc.Controls(0), DataGridView).Rows(row).Cells(0).Value = value
-        End Sub
-        Public ReadOnly Property DeleteButton As BarButtonItem Implements GridForm.IGridForm.DeleteButton, Redesign.IGridViewForm.DeleteBar
-            Get
-                Return Del
-            End Get
-        End Property
-        Public ReadOnly Property AddButton As BarButtonItem Implements GridForm.IGridForm.AddButton, Redesign.IGridViewForm.AddBar
-            Get
-                Return Add
-            End Get
-        End Property
-        Public ReadOnly Property GridView As GridView Implements GridForm.IGridForm.GridView
-            Get
-                Return Gv
-            End Get
-        End Property
-        Public ReadOnly Property BindingSource As BindingSource Implements GridForm.IGridForm.BindingSource, Redesign.IGridViewForm.BindingSource
-            Get
-                Return Bs
-            End Get
-        End Property
-        Public ReadOnly Property Form As Form Implements GridForm.IGridForm.Form
-            Get
-                Return Frm
-            End Get
-        End Property
         Private ReadOnly Property EditFrm As Form Implements Redesign.IEditForm.Frm
             Get
                 Return Dialog
@@ -121,8 +88,8 @@ Public Class GridFormTests
             fg.Load()
             Assert.Equal({"Ann"}, fg.ObjectList.Select(Function(c) c.Name))
             h.Add.PerformClick()
-            h.Type(1, "Bob")
-            h.Type(0, "Anna")
+            h.Type(1, 0, "Bob")
+            h.Type(0, 0, "Anna")
             Assert.Equal({"Anna", "Bob"}, names())
             h.Gv.FocusedRowHandle = 1
             h.Del.PerformClick()
@@ -132,7 +99,7 @@ Public Class GridFormTests
             Using frm2 = h2.Frm, dialog2 = h2.Dialog
                 h2.Bs.DataSource = svc.GetAll()
                 Dim gb As New Redesign.Grid.GridViewBuilder(Of Clerk)(h2, h2.Gv, svc)
-                h2.Type(0, "Anne")
+                h2.Type(0, 0, "Anne")
                 Assert.Equal({"Anne"}, names())
             End Using
 
