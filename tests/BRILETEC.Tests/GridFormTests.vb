@@ -1,8 +1,6 @@
 Imports BRILETEC
 Imports DevExpress.XtraBars
-Imports DevExpress.XtraGrid
 Imports DevExpress.XtraGrid.Columns
-Imports DevExpress.XtraGrid.Views.Grid
 
 ' The grid and edit-form controllers over a service that the host hands in.
 Public Class GridFormTests

@@ -2,9 +2,7 @@ Imports System.ComponentModel.DataAnnotations
 Imports BRILETEC
 Imports CR.Connections
 Imports DevExpress.XtraBars
-Imports DevExpress.XtraGrid
 Imports DevExpress.XtraGrid.Columns
-Imports DevExpress.XtraGrid.Views.Grid
 Imports SQLLib.Serv
 
 Public Class Clerk
