@@ -48,4 +48,37 @@ Public Class FaultTests
             Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\CRTests\" & key, False)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ByteAppenderFindsFirstAndLastOccurrence()
+        Dim ba As New CR.Bytes.ByteAppender("hello")
+        Assert.Equal(3, ba.GetIndexOf("lo"))
+        Assert.Equal(4, ba.GetIndexOf("o", 4))
+        Assert.Equal(-1, ba.GetIndexOf("x"))
+        Assert.Equal(3, ba.GetLastIndexOf("l"))
+        Assert.Equal(0, ba.GetLastIndexOf("he"))
+        Assert.Equal(-1, New CR.Bytes.ByteAppender("aXb").GetLastIndexOf("ab"))
+        Assert.Equal(1, New CR.Bytes.ByteAppender("aaa").GetLastIndexOf("aa"))
+    End Sub
+
+    <Fact>
+    Public Sub StartingbytesSplitterSplitsOnOneByteMarker()
+        Dim sp As New CR.Bytes.StartingbytesSplitter(New Byte() {2}, 100)
+        Dim out = sp.Split(New CR.Bytes.ByteAppender(ChrW(2) & "a" & ChrW(2) & "bb" & ChrW(2) & "c"), 7)
+        Assert.Equal({ChrW(2) & "a", ChrW(2) & "bb"}, out.Select(Function(b) b.GetString).ToArray)
+        Assert.Equal(ChrW(2) & "c", sp.Laststring)
+    End Sub
+
+    <Fact>
+    Public Sub DeleteOldLogFilesKeepsFilesWithoutADate()
+        Dim lg As New StoreTests.TxtLog With {.Dir = IO.Path.Combine(IO.Path.GetTempPath(), "crtests_" & Guid.NewGuid.ToString("N"))}
+        IO.Directory.CreateDirectory(lg.Dir)
+        Dim old = lg.GetChangingFileName(Now.AddDays(-20)), recent = lg.GetChangingFileName(Now), bad = IO.Path.Combine(lg.Dir, "Old_bad-date.txt")
+        For Each f In {old, recent, bad}
+            IO.File.WriteAllText(f, "x")
+        Next
+        lg.DeleteOldLogFiles(10)
+        Assert.Equal({bad, recent}, IO.Directory.GetFiles(lg.Dir).OrderBy(Function(f) f).ToArray)
+        IO.Directory.Delete(lg.Dir, True)
+    End Sub
 End Class

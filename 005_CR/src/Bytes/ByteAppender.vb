@@ -252,12 +252,13 @@ Public Class ByteAppender
     ''' </summary>
     Public Function GetIndexOf(ByVal str As String, Optional Startindex As Integer = 0) As Integer
         Dim compareindex As Integer
-        If Startindex >= Buff.Length - 1 Then Return -1
+        If Startindex > Buff.Length - 1 Then Return -1
         For i As Integer = Startindex To _buff.Length - 1
             If _buff(i) = Asc(str(compareindex)) Then
                 compareindex += 1
                 If compareindex = str.Length Then Return i - compareindex + 1
             Else
+                i -= compareindex
                 compareindex = 0
             End If
         Next
@@ -265,19 +266,21 @@ Public Class ByteAppender
     End Function
     Public Function GetLastIndexOf(ByVal str As String, Optional Startindex As Integer = 0) As Integer
         Dim compareindex As Integer = -1
-        Dim lastendpos As Integer
+        Dim lastendpos As Integer = -1
         For i As Integer = Startindex To _buff.Length - 1
             If _buff(i) = Asc(str(compareindex + 1)) Then
                 compareindex += 1
                 If compareindex = str.Length - 1 Then
                     lastendpos = i
-                    compareindex = 0
+                    i -= compareindex
+                    compareindex = -1
                 End If
             Else
-                compareindex = 0
+                i -= compareindex + 1
+                compareindex = -1
             End If
         Next
-        If lastendpos > 0 Then Return lastendpos - str.Length + 1 Else Return -1
+        If lastendpos >= 0 Then Return lastendpos - str.Length + 1 Else Return -1
     End Function
 
     ''' <summary>

@@ -59,6 +59,7 @@ Public Class StartingbytesSplitter
                 If _BegginingBytes(0) = bt Then
                     IsOK = False
                     Beginningcount = 1
+                    If _BegginingBytes.Count = 1 Then IsOK = True : Beginningcount = -1 : Return True
                 End If
             End If
             Return False

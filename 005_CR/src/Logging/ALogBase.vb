@@ -180,9 +180,9 @@ Public MustInherit Class ALogBase
                 If nameArr.Count > 1 Then
                     Dim bitsDate = nameArr(1).Split(".")
 
-                    ' If parsing fails, TryParseExact sets dt to DateTime.MinValue.
-                    Date.TryParseExact(bitsDate(0), fstr, System.Globalization.CultureInfo.InvariantCulture, _
-                       Globalization.DateTimeStyles.None, dt)
+                    ' A name without a date in this format keeps DATENOTSET, so it is never deleted.
+                    If Not Date.TryParseExact(bitsDate(0), fstr, System.Globalization.CultureInfo.InvariantCulture, _
+                       Globalization.DateTimeStyles.None, dt) Then dt = DATENOTSET
 
 
                 End If
