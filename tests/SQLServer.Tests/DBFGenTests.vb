@@ -45,5 +45,9 @@ Public Class DBFGenTests
         Assert.Equal("Anna", custs.GetOneByPk(Of Cust)(1).Name)
         Assert.True(custs.Delete(ann))
         Assert.Equal({"Bob"}, custs.Getall().Select(Function(c) c.Name))
+        ' The regions were inserted with their Custs list, which has no column; the join reads it back.
+        Dim rq = regions.GetNewSelectquery()
+        rq.InnerJoin(rh.Custs)
+        Assert.Equal({"South:Bob"}, regions.GetListFromQuery(rq).Select(Function(r) r.RName & ":" & String.Join(",", r.Custs.Select(Function(c) c.Name))))
     End Sub
 End Class

@@ -49,9 +49,23 @@ Public Class ErrorTests
                 eh.StopAllOnSQLFail = True
                 Assert.True(eh.WaitFORSQlOnConnectonfailOrStartUp())
 
-                ' Stopped: the failed connection is logged once and reported, and the call comes back.
+                ' Stopped: the failed connection waits for the server, and the call completes once it is back; the
+                ' failure is then logged once and reported.
                 s.Stop()
-                Assert.Empty(cs.GetAll())
+                eh.IsServiceStopped = False
+                Dim waiting = Tasks.Task.Run(Function() cs.GetAll())
+                For i = 1 To 600
+                    If eh.IsServiceStopped Then Exit For
+                    Thread.Sleep(100)
+                Next
+                Assert.True(eh.IsServiceStopped)
+                Thread.Sleep(1000)
+                Assert.False(waiting.IsCompleted)
+                s.Start()
+                Assert.True(waiting.Wait(60000))
+                Assert.Empty(waiting.Result)
+                Assert.False(eh.IsServiceStopped)
+                s.Stop()
                 Assert.Equal(2, log.Exceptions.Count)
                 Assert.Contains("error opening connection", log.Exceptions(1))
                 Assert.True(eh.HasError)

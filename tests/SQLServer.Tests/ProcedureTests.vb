@@ -27,6 +27,7 @@ Public Class ProcedureTests
             "SET @Total = @Qty * @Price; SELECT @Label = UPPER(@Label); END"))
         Ok(svc.PerformsqlNonquery("CREATE PROCEDURE ClearDay @Day smallint AS DELETE FROM Tally WHERE Day = @Day"))
         Ok(svc.PerformsqlNonquery("CREATE PROCEDURE ClearAll AS DELETE FROM Tally"))
+        Ok(svc.PerformsqlNonquery("CREATE PROCEDURE TallyLabel @TallyID int, @Label varchar(50) OUTPUT AS SELECT @Label = Label FROM Tally WHERE TallyID = @TallyID"))
 
         Dim t As New Tally With {.Qty = 6, .Price = 7, .Day = DayOfWeek.Tuesday, .Label = "ann"}
         Dim sp As New SpCreator(t, "AddTally", svc)
@@ -36,6 +37,10 @@ Public Class ProcedureTests
         t.Day = DayOfWeek.Friday
         sp.BuildandExecute({"Qty", "Price", "Day", "Label"}, {"Total", "TallyID"})
         Assert.Equal(2, t.TallyID)
+        ' An output-only string comes back into its property.
+        Dim lt As New Tally With {.TallyID = 2}
+        Call New SpCreator(lt, "TallyLabel", svc).BuildandExecute({"TallyID"}, {"Label"})
+        Assert.Equal("ANN", lt.Label)
 
         Call New SimpleSpCreator("ClearDay", svc).ExecuteWithOneparam("@Day", CShort(DayOfWeek.Tuesday), 30)
         Assert.Equal(1, svc.GetTableRowcount("Tally"))

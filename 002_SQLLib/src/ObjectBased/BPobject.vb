@@ -603,8 +603,8 @@ nexti:
                         i = i + 1
                     End If
 
-                Else
-
+                ElseIf bp.SourceColname <> parent.PrimaryKeyName Then
+                    ' A list prop sits on the object's own key (as AddToUpdatestring and AddParamater skip it).
                     If i > 0 Then
                         res = res + ","
                     End If
@@ -702,8 +702,8 @@ nexti:
                         i = i + 1
                     End If
 
-                Else
-
+                ElseIf bp.SourceColname <> parent.PrimaryKeyName Then
+                    ' A list prop sits on the object's own key (as AddToUpdatestring and AddParamater skip it).
                     If i > 0 Then
                         res = res + ","
                     End If

@@ -98,6 +98,7 @@ Public Class SpCreator
                     ' be given explicitly.
                     param = New SqlClient.SqlParameter("@" & prop, GetDBType(pd.PropertyType, prop))
                     param.Direction = ParameterDirection.Output
+                    If param.SqlDbType = SqlDbType.VarChar OrElse param.SqlDbType = SqlDbType.VarBinary Then param.Size = -1
                     cmd.Parameters.Add(param)
                 End If
             Else

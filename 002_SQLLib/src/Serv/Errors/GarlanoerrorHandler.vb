@@ -441,8 +441,8 @@ Public Class GarlaNoErrorHandler
     Protected Overridable Function IsServicefail(sqlx As SqlException) As Boolean
 
         ' Matching is done on message text, so it relies on the English wording of SqlClient
-        ' messages.
-        If sqlx.Message.Contains("error: 40 - Could not open a connection to SQL Server") Then
+        ' messages (Mono's SqlClient words error 40 as SNI_ERROR_40).
+        If sqlx.Message.Contains("error: 40 - Could not open a connection to SQL Server") OrElse sqlx.Message.Contains("error: 40 - SNI_ERROR_40") Then
             Return True
         ElseIf sqlx.Message.Contains("error: 0 - No process is on the other end of the pipe") Then
             Return True
