@@ -143,7 +143,7 @@ Public Class frmApplicationDirectories
     End Sub
 
     Private Sub BarDeleteotherfiles_ItemClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles BarDeleteotherfiles.ItemClick
-
+        barDeleteOthefilePaths_ItemClick(sender, e)
     End Sub
 
     ''' <summary>

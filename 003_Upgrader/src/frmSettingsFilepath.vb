@@ -8,7 +8,7 @@ Public Class frmSettingsFilepath
         ' Cancelling the dialog leaves the current path unchanged.
         If FBD.ShowDialog(Me) = DialogResult.OK Then
             CType(RegBindingSource.DataSource, Reg).UpgraderSettingsPath = FBD.SelectedPath
-            RegBindingSource.ResetCurrentItem() ' Mono's BindingSource does not pass on the object's PropertyChanged.
+            RegBindingSource.ResetBindings(False) ' Mono's BindingSource does not pass on the object's PropertyChanged.
         End If
     End Sub
 

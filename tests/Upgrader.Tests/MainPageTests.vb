@@ -165,4 +165,107 @@ Public Class MainPageTests
             Assert.Contains("some.log", answer.Captions)
         End Using
     End Sub
+
+    ''' <summary>The notepad.exe/explorer.exe processes started since the last call ("exe argument line"), each then ended.</summary>
+    Private Shared Function StartedStandIns() As List(Of String)
+        Dim found As New List(Of String)
+        For Each d In Directory.GetDirectories("/proc").Where(Function(x) Path.GetFileName(x).All(AddressOf Char.IsDigit))
+            Dim args As String()
+            Try
+                args = File.ReadAllText(Path.Combine(d, "cmdline")).TrimEnd(ChrW(0)).Split(ChrW(0))
+            Catch ex As Exception
+                Continue For
+            End Try
+            Dim i = Array.FindIndex(args, Function(a) a = "notepad.exe" OrElse a = "explorer.exe")
+            If i < 0 Then Continue For
+            found.Add(args(i) & " " & String.Join(" ", args.Skip(i + 1)))
+            Process.GetProcessById(CInt(Path.GetFileName(d))).Kill()
+        Next
+        Return found.OrderBy(Function(s) s).ToList
+    End Function
+
+    <Fact>
+    Public Sub OpenInNotepadAndExplore_StartTheStandInsForTheFormsFileOrFolder_AndTheProgramGoesOn()
+        Dim old = Environment.CurrentDirectory
+        Dim app = Path.Combine(Dir, "App Two")
+        ' Started as the README says: in the program's folder, beside the notepad.exe and explorer.exe stand-ins.
+        Environment.CurrentDirectory = Path.GetDirectoryName(New Uri(GetType(Upgrader.frmMain).Assembly.CodeBase).LocalPath)
+        Try
+            StartedStandIns()
+            Using f As New Upgrader.frmSettingsFilepath
+                f.Show()
+                f.barOpenNote.PerformClick()
+                f.BarExplore.PerformClick()
+            End Using
+            Using f As New Upgrader.frmClientSettings
+                f.Show()
+                f.BarOpenNote.PerformClick()
+            End Using
+            Using f As New Upgrader.frmServerSettings
+                f.Show()
+                f.BarOpenInNotePad.PerformClick()
+            End Using
+            Using f As New Upgrader.frmUpgraderDirectories
+                f.Show()
+                CType(Field(f, "_di"), DirectoryPathInfo).Upgrader.FileDirectory = app
+                f.BarExploreDirectory.PerformClick()
+            End Using
+            Using f As New Upgrader.frmApplicationDirectories
+                f.Show()
+                CType(Field(f, "_di"), DirectoryPathInfo).DirectoryList.Add(New DirectoryPathInfo.DirectoryFiles With {.FileDirectory = app})
+                f.gvDirectoryFiles.RefreshData()
+                f.gvDirectoryFiles.FocusedRowHandle = 0
+                f.BarOpendir.PerformClick()
+            End Using
+            Dim x = "explorer.exe /n, /e, ", n = "notepad.exe " & Dir & Path.DirectorySeparatorChar
+            Assert.Equal({x & Dir, x & app, x & app, n & "UpgraderClientSettings.xml", n & "UpgraderDirectorySettings.xml", n & "UpgraderServerSettings.xml"}, StartedStandIns())
+        Finally
+            Environment.CurrentDirectory = old
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SettingsPath_SetPathShowsTheChosenFolder()
+        Dim other = Path.Combine(Dir, "other")
+        Directory.CreateDirectory(other)
+        Using f As New Upgrader.frmSettingsFilepath
+            f.Show()
+            Assert.Equal(Dir, f.UpgraderSettingsPathLabel2.Text)
+            ' The folder dialog opens at the saved folder, and is answered OK.
+            Dim reg As New UpgraderApp.Reg With {.UpgraderSettingsPath = other}
+            Using answer As New DialogAnswerer
+                f.barsetPath.PerformClick()
+            End Using
+            Assert.Equal(other, f.UpgraderSettingsPathLabel2.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Compare_FileThatStartsTheOther_SaysWhereTheyDiffer()
+        Dim a = Path.Combine(Dir, "a.txt"), b = Path.Combine(Dir, "b.txt")
+        File.WriteAllText(a, "abc")
+        File.WriteAllText(b, "abcdef")
+        Using c As New Upgrader.frmCompare(New DirectoryPathInfo.DirectoryFiles)
+            c.Show()
+            Dim fd = CType(c.BteAndFileFunctions_FilediffsBindingSource.DataSource, BteAndFileFunctions.Filediffs)
+            fd.FileName1 = a
+            fd.FileName2 = b
+            c.bargetResult.PerformClick()
+            Assert.Equal("files differ at byte 3||64-65-66", CStr(c.ErrorCompareTextEdit.EditValue) & "|" & CStr(c.checkbyts1TextEdit.EditValue) & "|" & CStr(c.checkbyts2TextEdit.EditValue))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ApplicationDirectories_RightClickDeleteOtherFilePath_DeletesTheFocusedOne()
+        Using f As New Upgrader.frmApplicationDirectories
+            f.Show()
+            Dim paths = CType(Field(f, "_di"), DirectoryPathInfo).OtherfilePaths
+            paths.Add(New DirectoryPathInfo.ApplicationandPath With {.Path = "one.cfg"})
+            paths.Add(New DirectoryPathInfo.ApplicationandPath With {.Path = "two.cfg"})
+            f.GridView2.RefreshData()
+            f.GridView2.FocusedRowHandle = 1
+            f.BarDeleteotherfiles.PerformClick()
+            Assert.Equal({"one.cfg"}, paths.Select(Function(p) p.Path))
+        End Using
+    End Sub
 End Class

@@ -46,8 +46,8 @@ Public Class BteAndFileFunctions
                     ErrorCompare = "ok"
                 Else
                     ErrorCompare = "files differ at byte " & i
-                    checkbyts1 = BitConverter.ToString(b1, i, Math.Min(8, b1.Length - i))
-                    checkbyts2 = BitConverter.ToString(b2, i, Math.Min(8, b2.Length - i))
+                    checkbyts1 = If(i < b1.Length, BitConverter.ToString(b1, i, Math.Min(8, b1.Length - i)), "")
+                    checkbyts2 = If(i < b2.Length, BitConverter.ToString(b2, i, Math.Min(8, b2.Length - i)), "")
                 End If
             Catch ex As Exception
                 ErrorCompare = ex.Message
