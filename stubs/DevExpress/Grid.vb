@@ -104,6 +104,8 @@ Namespace XtraGrid
         ''' </summary>
         Friend Sub BindGrid()
             If _initializing OrElse View Is Nothing Then Return
+            ' An open editor belongs to a row that may have moved: it is cancelled, not written.
+            _grid.CancelEdit()
             _syncing = True
             Try
                 Dim gv = TryCast(View, GridView)

@@ -63,6 +63,22 @@ Public Class GridFormTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FormGridH_DeleteWithAnOpenEditor_LeavesTheOtherRows()
+        Dim svc As New JobService("a", "b"), h = JobGrid()
+        Using h.Frm
+            Dim fg As New GridForm.FormGridH(Of Job)(h, svc)
+            fg.Load()
+            Dim g = DirectCast(h.Gc.Controls(0), DataGridView)
+            g.CurrentCell = g.Rows(0).Cells(0)
+            g.BeginEdit(True)
+            h.Del.PerformClick()
+            g.EndEdit()
+            Assert.Equal({"b"}, svc.Items.Select(Function(j) j.Name))
+            Assert.Empty(svc.Saved)
+        End Using
+    End Sub
+
     Private Shared Function Shown(edit As DevExpress.XtraEditors.Repository.RepositoryItemLookUpEditBase) As String()
         Return DirectCast(edit.DataSource, BindingSource).Cast(Of Object).Select(Function(r) CStr(ComponentModel.TypeDescriptor.GetProperties(r)(edit.DisplayMember).GetValue(r))).ToArray()
     End Function
