@@ -28,6 +28,9 @@ Namespace XtraGrid
             AddHandler _grid.CellValueNeeded, AddressOf GridCellValueNeeded
             AddHandler _grid.CellValuePushed, AddressOf GridCellValuePushed
             AddHandler _grid.MouseUp, AddressOf GridMouseUp
+            ' Mono makes the form's BindingContext on first use, and a combo cell's editor is the first
+            ' user: the grid then rebinds and closes that editor. The grid's own context avoids that.
+            _grid.BindingContext = New BindingContext()
             ' A lookup cell whose value is not in its list is shown empty instead of raising an error.
             AddHandler _grid.DataError, Sub(s, e) e.ThrowException = False
         End Sub
@@ -134,8 +137,8 @@ Namespace XtraGrid
             Dim lookup = TryCast(c.ColumnEdit, XtraEditors.Repository.RepositoryItemLookUpEdit)
             Dim pd = ItemProperties().Find(If(c.FieldName, ""), True)
             If lookup IsNot Nothing AndAlso lookup.DataSource IsNot Nothing Then
-                Dim cb As New DataGridViewComboBoxColumn() With {.DataSource = lookup.Rows(), .DisplayMember = lookup.DisplayMember}
-                If lookup.ValueMember <> "" Then cb.ValueMember = lookup.ValueMember
+                Dim cb As New DataGridViewComboBoxColumn()
+                cb.Items.AddRange(lookup.Rows().Cast(Of Object)().Select(Function(r) CObj(lookup.TextOf(r))).ToArray())
                 col = cb
             ElseIf pd IsNot Nothing AndAlso pd.PropertyType Is GetType(Boolean) Then
                 col = New DataGridViewCheckBoxColumn()
@@ -194,8 +197,22 @@ Namespace XtraGrid
 
         Private Sub GridCellValueNeeded(sender As Object, e As DataGridViewCellValueEventArgs)
             If View Is Nothing OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Return
-            e.Value = View.GetRowCellValue(e.RowIndex, ColumnAt(e.ColumnIndex))
+            e.Value = MapLookup(e.ColumnIndex, View.GetRowCellValue(e.RowIndex, ColumnAt(e.ColumnIndex)), True)
         End Sub
+
+        ''' <summary>
+        ''' A lookup column lists its rows' DisplayMember texts: a value is shown as its row's text (empty
+        ''' when it has none) and a chosen text gives its row's ValueMember value. Other columns pass values on.
+        ''' </summary>
+        Private Function MapLookup(index As Integer, value As Object, toText As Boolean) As Object
+            Dim lookup = If(TypeOf _grid.Columns(index) Is DataGridViewComboBoxColumn, TryCast(ColumnAt(index).ColumnEdit, XtraEditors.Repository.RepositoryItemLookUpEdit), Nothing)
+            If lookup Is Nothing Then Return value
+            For Each r In lookup.Rows()
+                If toText AndAlso Equals(lookup.ValueOf(r), value) Then Return lookup.TextOf(r)
+                If Not toText AndAlso lookup.TextOf(r) = Convert.ToString(value) Then Return lookup.ValueOf(r)
+            Next
+            Return If(toText, "", value)
+        End Function
 
         ''' <summary>An edited cell is written to the row's property, then CellValueChanged is raised.</summary>
         Private Sub GridCellValuePushed(sender As Object, e As DataGridViewCellValueEventArgs)
@@ -204,7 +221,7 @@ Namespace XtraGrid
             Dim row = View.GetRow(e.RowIndex)
             Dim pd = If(row Is Nothing OrElse col Is Nothing, Nothing, TypeDescriptor.GetProperties(row).Find(col.FieldName, True))
             If pd Is Nothing OrElse pd.IsReadOnly Then Return
-            pd.SetValue(row, XtraEditors.BaseEdit.ConvertTo(e.Value, pd.PropertyType))
+            pd.SetValue(row, XtraEditors.BaseEdit.ConvertTo(MapLookup(e.ColumnIndex, e.Value, False), pd.PropertyType))
             View.RaiseCellValueChanged(e.RowIndex, col, pd.GetValue(row))
         End Sub
 

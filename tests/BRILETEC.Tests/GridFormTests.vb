@@ -64,6 +64,23 @@ Public Class GridFormTests
     End Sub
 
     <Fact>
+    Public Sub FormGridH_LookupChoice_SetsTheEnumAndSaves()
+        Dim svc As New JobService("a"), h = JobGrid()
+        Using h.Frm
+            Dim fg As New GridForm.FormGridH(Of Job)(h, svc)
+            fg.Load()
+            Dim g = DirectCast(h.Gc.Controls(0), DataGridView)
+            g.CurrentCell = g.Rows(0).Cells(1)
+            g.BeginEdit(True)
+            DirectCast(g.EditingControl, ComboBox).SelectedIndex = 1
+            g.EndEdit()
+            Assert.Equal(Shift.Late_Night, svc.Items(0).Shift)
+            Assert.Same(svc.Items(0), svc.Saved.Single())
+            Assert.Equal("Late Night", g.Rows(0).Cells(1).FormattedValue)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FormGridH_DeleteWithAnOpenEditor_LeavesTheOtherRows()
         Dim svc As New JobService("a", "b"), h = JobGrid()
         Using h.Frm
