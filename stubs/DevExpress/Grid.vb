@@ -155,13 +155,15 @@ Namespace XtraGrid
             Return col
         End Function
 
-        ''' <summary>Selects the view's focused row in the DataGridView.</summary>
+        ''' <summary>Makes the view's focused row the DataGridView's current and selected row.</summary>
         Friend Sub ShowFocus()
             If View Is Nothing OrElse _syncing Then Return
             Dim h = View.FocusedRowHandle
             If h < 0 OrElse h >= _grid.RowCount Then Return
             _syncing = True
             Try
+                Dim sel = SelectedRows()
+                MoveCurrentRow(h, If(sel.Contains(h), sel, {h}))
                 If Not _grid.Rows(h).Selected Then
                     _grid.ClearSelection()
                     _grid.Rows(h).Selected = True
@@ -169,6 +171,16 @@ Namespace XtraGrid
             Finally
                 _syncing = False
             End Try
+        End Sub
+
+        ''' <summary>Puts the DataGridView's current cell (its marker) on row h, then selects the given rows.</summary>
+        Private Sub MoveCurrentRow(h As Integer, selected As Integer())
+            If _grid.Columns.Count = 0 OrElse (_grid.CurrentCell IsNot Nothing AndAlso _grid.CurrentCell.RowIndex = h) Then Return
+            _grid.CurrentCell = _grid.Rows(h).Cells(If(_grid.CurrentCell Is Nothing, 0, _grid.CurrentCell.ColumnIndex))
+            _grid.ClearSelection()
+            For Each r In selected
+                _grid.Rows(r).Selected = True
+            Next
         End Sub
 
         Friend ReadOnly Property IsEditing As Boolean
@@ -225,12 +237,17 @@ Namespace XtraGrid
             View.RaiseCellValueChanged(e.RowIndex, col, pd.GetValue(row))
         End Sub
 
-        ''' <summary>A right click on a row focuses it and shows the menu that PopupMenuShowing supplies.</summary>
+        ''' <summary>
+        ''' A click on a row header focuses its row as a cell click does (Mono's DataGridView only selects it).
+        ''' A right click on a row focuses it and shows the menu that PopupMenuShowing supplies.
+        ''' </summary>
         Private Sub GridMouseUp(sender As Object, e As MouseEventArgs)
             Dim gv = TryCast(View, GridView)
-            If e.Button <> MouseButtons.Right OrElse gv Is Nothing Then Return
+            If gv Is Nothing Then Return
             Dim hit = _grid.HitTest(e.X, e.Y)
             Dim inRow = hit.RowIndex >= 0 AndAlso hit.RowIndex < gv.RowCount
+            If e.Button = MouseButtons.Left AndAlso inRow AndAlso hit.Type = DataGridViewHitTestType.RowHeader Then MoveCurrentRow(hit.RowIndex, SelectedRows())
+            If e.Button <> MouseButtons.Right Then Return
             If inRow Then gv.FocusedRowHandle = hit.RowIndex
             Dim menu = gv.RaisePopupMenuShowing(If(inRow, hit.RowIndex, ColumnView.InvalidRowHandle), inRow)
             If menu IsNot Nothing AndAlso menu.Items.Count > 0 Then menu.CreateContextMenu().Show(_grid, e.Location)

@@ -268,4 +268,26 @@ Public Class MainPageTests
             Assert.Equal({"one.cfg"}, paths.Select(Function(p) p.Path))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ApplicationDirectories_RowHeaderClick_FocusesThatApplication_AndADeleteKeepsTheMarkerOnTheFocusedRow()
+        Using f As New Upgrader.frmApplicationDirectories
+            f.Show()
+            Dim apps = CType(Field(f, "_di"), DirectoryPathInfo).DirectoryList
+            For Each n In {"AppA", "AppB", "AppC"}
+                apps.Add(New DirectoryPathInfo.DirectoryFiles With {.ApplicationName = n})
+            Next
+            f.gvDirectoryFiles.RefreshData()
+            Dim g = DirectCast(f.GridControl1.Controls(0), DataGridView)
+            Dim y = g.GetRowDisplayRectangle(1, False).Y + 5
+            For Each m In {"OnMouseDown", "OnMouseUp"}
+                GetType(Control).GetMethod(m, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(g, {New MouseEventArgs(MouseButtons.Left, 1, 5, y, 0)})
+            Next
+            Assert.Equal({1, 1}, {f.gvDirectoryFiles.FocusedRowHandle, g.CurrentCell.RowIndex})
+            f.bardeleteApp.PerformClick()
+            Assert.Equal({"AppA", "AppC"}, apps.Select(Function(a) a.ApplicationName))
+            Assert.Equal({1, 1}, {f.gvDirectoryFiles.FocusedRowHandle, g.CurrentCell.RowIndex})
+            Assert.Equal({1}, g.SelectedRows.Cast(Of DataGridViewRow).Select(Function(r) r.Index))
+        End Using
+    End Sub
 End Class
