@@ -162,20 +162,20 @@ Namespace XtraGrid
             If h < 0 OrElse h >= _grid.RowCount Then Return
             _syncing = True
             Try
-                Dim sel = SelectedRows()
-                MoveCurrentRow(h, If(sel.Contains(h), sel, {h}))
                 If Not _grid.Rows(h).Selected Then
                     _grid.ClearSelection()
                     _grid.Rows(h).Selected = True
                 End If
+                MoveCurrentRow(h)
             Finally
                 _syncing = False
             End Try
         End Sub
 
-        ''' <summary>Puts the DataGridView's current cell (its marker) on row h, then selects the given rows.</summary>
-        Private Sub MoveCurrentRow(h As Integer, selected As Integer())
+        ''' <summary>Puts the DataGridView's current cell (its marker) on row h; the selected rows stay selected.</summary>
+        Private Sub MoveCurrentRow(h As Integer)
             If _grid.Columns.Count = 0 OrElse (_grid.CurrentCell IsNot Nothing AndAlso _grid.CurrentCell.RowIndex = h) Then Return
+            Dim selected = SelectedRows()
             _grid.CurrentCell = _grid.Rows(h).Cells(If(_grid.CurrentCell Is Nothing, 0, _grid.CurrentCell.ColumnIndex))
             _grid.ClearSelection()
             For Each r In selected
@@ -246,7 +246,7 @@ Namespace XtraGrid
             If gv Is Nothing Then Return
             Dim hit = _grid.HitTest(e.X, e.Y)
             Dim inRow = hit.RowIndex >= 0 AndAlso hit.RowIndex < gv.RowCount
-            If e.Button = MouseButtons.Left AndAlso inRow AndAlso hit.Type = DataGridViewHitTestType.RowHeader Then MoveCurrentRow(hit.RowIndex, SelectedRows())
+            If e.Button = MouseButtons.Left AndAlso inRow AndAlso hit.Type = DataGridViewHitTestType.RowHeader Then MoveCurrentRow(hit.RowIndex)
             If e.Button <> MouseButtons.Right Then Return
             If inRow Then gv.FocusedRowHandle = hit.RowIndex
             Dim menu = gv.RaisePopupMenuShowing(If(inRow, hit.RowIndex, ColumnView.InvalidRowHandle), inRow)
