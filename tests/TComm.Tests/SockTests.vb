@@ -130,6 +130,10 @@ Public Class SockTests
         Dim cl As New ReconClient(port)
         Try
             Assert.True(cl.Connectandstart())
+            ' Connectandstart can return before the server has accepted the socket, and a stop in
+            ' that gap leaves it open; one echo shows that the server holds the client.
+            cl.Send(cl.GetNewSendinfo(New ByteAppender("first")))
+            Assert.True(WaitFor(Function() cl.Got.Contains("ECHO:first")))
             srv.CloseandStop()
             Assert.True(WaitFor(Function() Not cl.IsConnected))
             srv = New EchoServer(port)
