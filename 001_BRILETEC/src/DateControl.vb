@@ -287,10 +287,16 @@ Public Class DateControl
     Private Sub EndTimeTimeEdit_EditValueChanging(sender As Object, e As ChangingEventArgs) Handles EndTimeTimeEdit.EditValueChanging
         Dim se As StartEndTimes = TryCast(Me.StartEndTimesBindingSource.DataSource, StartEndTimes)
         If se IsNot Nothing Then
-            se.SetEndTime(CDate(e.NewValue))
-            If Me._isInitialised Then
-                Me.SetDateFooter()
-            End If
+            Try
+                If e.NewValue IsNot Nothing Then
+                    se.SetEndTime(CDate(e.NewValue))
+                    If Me._isInitialised Then
+                        Me.SetDateFooter()
+                    End If
+                End If
+            Catch ex As Exception
+
+            End Try
         End If
     End Sub
 
@@ -298,6 +304,7 @@ Public Class DateControl
     ''' A value that cannot be converted or applied is ignored, and the edit still goes ahead.
     ''' </summary>
     Private Sub StartTimeTimeEdit_EditValueChanging(sender As Object, e As ChangingEventArgs) Handles StartTimeTimeEdit.EditValueChanging
+        If e.NewValue Is Nothing Then Return
         Dim se As StartEndTimes = TryCast(Me.StartEndTimesBindingSource.DataSource, StartEndTimes)
         If se IsNot Nothing Then
             Try
@@ -312,6 +319,7 @@ Public Class DateControl
     End Sub
 
     Private Sub StartDateEdit_EditValueChanging(sender As Object, e As ChangingEventArgs) Handles StartDateDateEdit.EditValueChanging
+        If e.NewValue Is Nothing Then Return
         Dim se As StartEndTimes = TryCast(Me.StartEndTimesBindingSource.DataSource, StartEndTimes)
         If se IsNot Nothing Then
             Try
@@ -327,6 +335,7 @@ Public Class DateControl
     End Sub
 
     Private Sub EndDateEdit_EditValueChanging(sender As Object, e As ChangingEventArgs) Handles EndDateDateEdit.EditValueChanging
+        If e.NewValue Is Nothing Then Return
         Dim se As StartEndTimes = TryCast(Me.StartEndTimesBindingSource.DataSource, StartEndTimes)
         If se IsNot Nothing Then
             Try

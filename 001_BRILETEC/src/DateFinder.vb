@@ -388,6 +388,7 @@ Public Class DateFinder
     ''' Each editor change is saved unless a menu click has turned saving off.
     ''' </summary>
     Private Sub EndDateDateEdit_EditValueChanging(sender As Object, e As ChangingEventArgs) Handles EndDateDateEdit.EditValueChanging
+        If Not IsDate(e.NewValue) Then Return
         ' Keep the stored time of day and take only the date from the editor. A new date D with an
         ' end time of 17:30 becomes D 17:30.
         RDdates.SetendDatenoUpdate(CDate(e.NewValue).Date + RDdates.ReportEndTime.TimeOfDay)
@@ -395,15 +396,18 @@ Public Class DateFinder
     End Sub
 
     Private Sub EndTimeTimeEdit_EditValueChanging(sender As Object, e As ChangingEventArgs) Handles EndTimeTimeEdit.EditValueChanging
+        If Not IsDate(e.NewValue) Then Return
         ' Keep the stored date part and take only the time of day from the editor.
         RDdates.SetendDatenoUpdate(RDdates.ReportEndTime.Date + CDate(e.NewValue).TimeOfDay)
         _SerialHolder.Serialise()
     End Sub
     Private Sub StartTimeTimeEdit_EditValueChanging(sender As Object, e As ChangingEventArgs) Handles StartTimeTimeEdit.EditValueChanging
+        If Not IsDate(e.NewValue) Then Return
         RDdates.SetStartDatenoUpdate(RDdates.ReportStartDate.Date + CDate(e.NewValue).TimeOfDay)
         _SerialHolder.Serialise()
     End Sub
     Private Sub StartDateDateEdit_EditValueChanging(sender As Object, e As ChangingEventArgs) Handles StartDateDateEdit.EditValueChanging
+        If Not IsDate(e.NewValue) Then Return
         RDdates.SetStartDatenoUpdate(CDate(e.NewValue).Date + RDdates.ReportStartDate.TimeOfDay)
         _SerialHolder.Serialise()
     End Sub
