@@ -106,7 +106,7 @@ Public Class EditorBuilder
     ''' Any spin editor with a set range, increment or integer mode keeps its own settings.
     ''' </summary>
     Private Function Isdefaultspin(spedit As RepositoryItemSpinEdit) As Boolean
-        If spedit.MaxValue = 0 AndAlso spedit.Increment = 0 AndAlso spedit.IsFloatValue AndAlso spedit.MinValue = 0 Then
+        If spedit.MaxValue = 0 AndAlso spedit.Increment = 1 AndAlso spedit.IsFloatValue AndAlso spedit.MinValue = 0 Then
             Return True
         Else
             Return False
@@ -347,7 +347,8 @@ Public Class EditorBuilder
     Protected Overridable Function GetLookUpEditList(Of t)(sproperty As String, ph As CR.PropertyHelper(Of t)) As ListData
         Dim ld As ListData
 
-        Dim nobj = TryCast(Activator.CreateInstance(ph.GetPropertyType(sproperty)), CR.INameObject)
+        Dim propType As Type = ph.GetPropertyType(sproperty)
+        Dim nobj = If(GetType(CR.INameObject).IsAssignableFrom(propType), TryCast(Activator.CreateInstance(propType), CR.INameObject), Nothing)
         If nobj IsNot Nothing Then
             If _service IsNot Nothing Then
                 ld = New ListData

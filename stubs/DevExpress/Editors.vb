@@ -601,7 +601,8 @@ Namespace XtraEditors.Repository
     Public Class RepositoryItemSpinEdit
         Inherits RepositoryItemButtonEdit
 
-        Private _min, _max, _inc As Decimal
+        Private _min, _max As Decimal
+        Private _inc As Decimal = 1
         Private _float As Boolean = True
 
         Public Property MinValue As Decimal
