@@ -79,6 +79,7 @@ Public Class GridViewcontext(Of t As Class)
             ' The original caption is kept because SetObject overwrites button.Caption. Building
             ' from it stops names piling up.
             _ogtext = button.Caption
+            _ogenabled = button.Enabled
             _mu = New DXMenuItem(button.Caption)
             _mu.Image = Me.button.Glyph
             Me.isdelete = isdelete
@@ -87,6 +88,7 @@ Public Class GridViewcontext(Of t As Class)
         Public isedit As Boolean
         Private WithEvents button As BarButtonItem
         Private _ogtext As String
+        Private _ogenabled As Boolean
         Private WithEvents _mu As DXMenuItem
         Private isdelete As Boolean
         Private _parent As GridViewcontext(Of t)
@@ -122,7 +124,10 @@ Public Class GridViewcontext(Of t As Class)
         ''' </summary>
         Private Function ShouldEnableorAdd(obj As t) As Boolean
             Dim badded As Boolean
+            Dim bcur = button.Enabled
+            button.Enabled = _ogenabled
             Dim bdef = _parent.ShouldEnableorAdd(button, obj, badded)
+            button.Enabled = bcur
             If badded Then Return bdef
             If obj IsNot Nothing Then
                 Dim i = TryCast(obj, IContextEnableObject)
