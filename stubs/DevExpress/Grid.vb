@@ -598,6 +598,10 @@ Namespace XtraGrid.Views.Grid
             Return 0
         End Function
 
+        Public Function IsGroupRow(rowHandle As Integer) As Boolean
+            Return False
+        End Function
+
         Friend Function RaisePopupMenuShowing(rowHandle As Integer, inDataRow As Boolean) As Utils.Menu.DXPopupMenu
             Dim e As New PopupMenuShowingEventArgs(New ViewInfo.GridHitInfo(rowHandle, inDataRow))
             RaiseEvent PopupMenuShowing(Me, e)

@@ -188,6 +188,10 @@ Namespace HideableGroupRowFooters
             Dim count As Integer = MyBase.GetRowFooterCount(rowHandle, rowVisibleIndex, isExpanded)
             Dim result As Integer = count
             Dim currentRowFooterRowHandle As Integer = rowHandle
+            ' A data row has no footer of its own, so its first footer belongs to the parent group.
+            If Not View.IsGroupRow(rowHandle) Then
+                currentRowFooterRowHandle = View.GetParentRowHandle(rowHandle)
+            End If
             ' Walks from the row up through its parents, one level for each footer the base grid
             ' would show.
             For i As Integer = 0 To count - 1
