@@ -96,6 +96,7 @@ Public Class MyBarButtonItem
                     ' (98,38) and (98,34), a 4-pixel right triangle in the bottom-right corner.
                     Dim cloverPoints As Point() = New Point() {New Point(e.LinkInfo.Bounds.Right - 6, e.LinkInfo.Bounds.Bottom - 2), New Point(e.LinkInfo.Bounds.Right - 2, e.LinkInfo.Bounds.Bottom - 2), New Point(e.LinkInfo.Bounds.Right - 2, e.LinkInfo.Bounds.Bottom - 6)}
                     e.Graphics.FillPolygon(solidBrush, cloverPoints)
+                    solidBrush.Dispose()
 
                 End If
             End Sub
