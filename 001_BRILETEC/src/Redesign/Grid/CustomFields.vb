@@ -188,10 +188,10 @@ Namespace Redesign.Grid
                     End If
                 Else
                     Dim pd As Type = _tw.GetPD(gcol.FieldName).PropertyType
-                    If pd.IsEnum Then
+                    If pd.IsEnum AndAlso rel IsNot Nothing Then
                         ld = GetEnumListData(pd, Nothing)
                         SetLookupBindingSource(rel, ld)
-                    ElseIf GetType(SqlObject).IsAssignableFrom(pd) Then
+                    ElseIf rel IsNot Nothing AndAlso GetType(SqlObject).IsAssignableFrom(pd) Then
                         ld = GetListDataForSqlobjCol(pd, Me.listbuider)
                         SetLookupBindingSource(rel, ld)
                     ElseIf relcheck IsNot Nothing Then
