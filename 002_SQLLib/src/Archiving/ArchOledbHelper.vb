@@ -100,7 +100,7 @@ Namespace Archiving
             Dim sadar5 As New OleDbCommand
 
             Using sadar As New OleDbConnection
-                sadar.ConnectionString = GetOledbConStr(Connections.ARCHCON)
+                sadar.ConnectionString = GetOledbConStr(index)
                 Try
 
 
