@@ -106,10 +106,8 @@ Namespace Archiving
 
             End Property
             Public Overridable Function Contains(ByVal startDate As DateTime, ByVal enddate As DateTime) As Boolean Implements ITableDataService.Contains
-                ' Matches only when the start date or the end date lies within this table's range.
-                If Contains(startDate) Then Return True
-                If Contains(enddate) Then Return True
-                Return False
+                ' Matches when the span overlaps this table's range.
+                Return Me.Startdate <= enddate AndAlso LastDate >= startDate
             End Function
 
             Public Overridable Function Contains(ByVal sDate As DateTime) As Boolean Implements ITableDataService.Contains

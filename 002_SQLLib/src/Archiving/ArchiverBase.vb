@@ -542,11 +542,11 @@ Public MustInherit Class ArchiverBase(Of t As {SqlObject, New}, c As {SqlObject,
         End Property
 
         ''' <summary>
-        ''' Returns True when either end of the span lies within StartDate..EndDate. StartDate is
+        ''' Returns True when the span overlaps StartDate..EndDate. StartDate is
         ''' midnight of the name's date, and EndDate keeps its time.
         ''' </summary>
         Public Overridable Function Contains(startdate As Date, enddate As Date) As Boolean
-            If Me.EndDate >= enddate AndAlso Me.StartDate <= enddate Then
+            If Me.EndDate >= startdate AndAlso Me.StartDate <= enddate Then
                 Return True
             End If
             If Me.EndDate >= startdate AndAlso Me.StartDate <= startdate Then
