@@ -1,5 +1,6 @@
 Imports System.Data
 Imports System.Data.SqlClient
+Imports System.Linq
 Module CommandExtensions
     <System.Runtime.CompilerServices.Extension>
     Public Sub Print(ByVal cmd As SqlCommand)
@@ -20,7 +21,7 @@ Module CommandExtensions
             Next
             sqlStr &= " )"
         Else
-            For Each param As SqlParameter In cmd.Parameters
+            For Each param As SqlParameter In cmd.Parameters.Cast(Of SqlParameter)().OrderByDescending(Function(p) p.ParameterName.Length)
                 ' Each parameter name in the text is replaced by its literal. A parameter whose
                 ' value is Nothing is removed from the text.
                 sqlStr = sqlStr.Replace(param.ParameterName, param.GetValuestring)
