@@ -167,7 +167,7 @@ Partial Public Class Bpobject
                     PropObject = Createdbpparent.GetnewPropObject(_prop, PD.PropertyType)
 
                     Dim dict As System.Collections.IDictionary = GetNewDict()
-                    _ddd.Add(ParentObjectPK, New Dictionary(Of Object, Bpobject))
+                    _ddd.Add(ParentObjectPK, dict)
                     _ddd(ParentObjectPK).Add(PropObjectPK, PropObject)
                     SetNewPropertyDictOrList(PropObject, Createdbpparent, dict, PropObjectPK)
 
