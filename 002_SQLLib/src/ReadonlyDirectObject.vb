@@ -29,7 +29,7 @@ Public Class ReadonlyDirectObject
         ElseIf col.DataType Is GetType(Date) Then
             Return DateFMT.DATENOTSET
         ElseIf col.DataType Is GetType(Byte()) Then
-            Dim b As Byte = 0
+            Dim b As Byte() = New Byte() {}
             Return b
         End If
         Return 0

@@ -892,8 +892,7 @@ Public MustInherit Class SqlObject
                     ElseIf col.DataType Is GetType(DateTime) Then
                         Return DateFMT.DATENOTSET
                     ElseIf col.DataType Is GetType(Byte()) Then
-                        Dim b As Byte
-                        Return b
+                        Return New Byte() {}
                     Else
                         Return 0
                     End If
