@@ -198,6 +198,7 @@ Public Class GarlaNoErrorHandler
 
         Private _IDBConSQLSVName As IConnectionDataIndexandSQLSVName
         Private _rewaitConnect As ManualResetEvent
+        Private ReadOnly _rewaitLock As New Object
         Private _sc As System.ServiceProcess.ServiceController
         Private _runstop As Boolean
 
@@ -300,23 +301,30 @@ Public Class GarlaNoErrorHandler
                 Return True
 
             End If
-            ' Clearing the flag here discards any StopThread request made before this call.
-            _runstop = False
+            ' A StopThread request made before this call ends it at once.
+            If _runstop Then Return False
             IsServiceStopped = True
-            If _rewaitConnect IsNot Nothing Then
-                ' Another thread is already polling, so this one waits for its result and does not
-                ' poll itself.
-                If _rewaitConnect.WaitOne(0) = False Then
-                    _rewaitConnect.WaitOne()
-                    Return True
+            Dim rewait As ManualResetEvent = Nothing
+            SyncLock _rewaitLock
+                If _rewaitConnect IsNot Nothing Then
+                    ' Another thread is already polling, so this one waits for its result and does not
+                    ' poll itself.
+                    If _rewaitConnect.WaitOne(0) = False Then
+                        rewait = _rewaitConnect
+                    Else
+                        ' Resetting the event holds other threads in Waitonevent until this loop sets it
+                        ' again.
+                        _rewaitConnect.Reset()
+                    End If
+                Else
+
+                    _rewaitConnect = New ManualResetEvent(False)
+
                 End If
-                ' Resetting the event holds other threads in Waitonevent until this loop sets it
-                ' again.
-                _rewaitConnect.Reset()
-            Else
-
-                _rewaitConnect = New ManualResetEvent(False)
-
+            End SyncLock
+            If rewait IsNot Nothing Then
+                rewait.WaitOne()
+                Return True
             End If
             _parent.LogInDebug("Service Checker start checking service")
 
@@ -372,8 +380,8 @@ Public Class GarlaNoErrorHandler
                 Return _runstop
             End Get
             Set(value As Boolean)
-                ' Any assignment, even False, requests a stop. Only WaitForservice clears it.
-                _runstop = True
+                ' True requests a stop; False clears a pending one.
+                _runstop = value
             End Set
         End Property
     End Class

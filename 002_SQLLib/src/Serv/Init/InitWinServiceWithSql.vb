@@ -113,6 +113,8 @@ Public Class WinServiceInit
 
         SetLogger()
         Me.Service = service
+        ' A new start clears a stop request left by an earlier stop.
+        GarlaNoErrorHandler.Inst.StopThread = False
 
         ' IsBackground is not set, so this thread keeps the process alive while it waits for SQL.
         ' StopMe ends the wait.
@@ -124,6 +126,7 @@ Public Class WinServiceInit
     Public Sub StartServicenoInit()
         'started from windows service start  first lets init and get the sqlserv running
         SetLogger()
+        GarlaNoErrorHandler.Inst.StopThread = False
         _th = New Threading.Thread(New Threading.ParameterizedThreadStart(AddressOf Me.RunStartupFunctions))
         _th.Start(False)
 
