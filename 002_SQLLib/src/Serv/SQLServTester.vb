@@ -39,6 +39,7 @@ Public MustInherit Class SQLServTesterBase
 
     Protected Sub CreateNewEvent()
         _re = New Threading.ManualResetEvent(True)
+        _isReset = False
     End Sub
 
     ''' <summary>
@@ -146,7 +147,7 @@ Public Class SQLServTester
     End Function
 
     Public Shared Function DoesServiceExist(serviceName As String) As Boolean
-        Dim _sc = New ServiceController(serviceName)
+        Using _sc = New ServiceController(serviceName)
         Try
             ' Reading Status forces a lookup of the named service. Any failure is reported as not
             ' existing.
@@ -156,6 +157,7 @@ Public Class SQLServTester
         Catch ex As Exception
             Return False
         End Try
+        End Using
     End Function
 End Class
 

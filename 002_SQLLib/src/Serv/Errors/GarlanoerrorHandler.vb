@@ -273,6 +273,7 @@ Public Class GarlaNoErrorHandler
                     _sc.Refresh()
                     Return True
                 Catch ex As Exception
+                    _sc.Dispose()
                     _sc = Nothing
                     Return False
                 End Try
@@ -348,6 +349,7 @@ Public Class GarlaNoErrorHandler
                     Catch ex As Exception
                         ' After a failure the controller is dropped, and later passes use
                         ' _sb.TestConnection.
+                        _sc.Dispose()
                         _sc = Nothing
 
                     End Try
