@@ -67,7 +67,10 @@ Public MustInherit Class SimpleExService
             sqlcon.Open()
 
         Catch ex As Exception
-
+            If sqlcon IsNot Nothing Then
+                sqlcon.Dispose()
+            End If
+            sqlcon = Nothing
         End Try
         Return sqlcon
     End Function
