@@ -58,6 +58,8 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
                 sno &= " varchar( " & cb.Size & ") "
             ElseIf (cb.ColumnType = SqlDbType.Binary) Then
                 sno &= " Binary( " & cb.Size & ") "
+            ElseIf cb.ColumnType = SqlDbType.NVarChar OrElse cb.ColumnType = SqlDbType.Char OrElse cb.ColumnType = SqlDbType.NChar OrElse cb.ColumnType = SqlDbType.VarBinary Then
+                sno &= " " & cb.ColumnType.ToString & "( " & cb.Size & ") "
             Else
                 ' Other types use the SqlDbType enum name as the SQL type name, e.g. SqlDbType.Int
                 ' gives " Int ".

@@ -223,6 +223,8 @@ Public Class TableBuilder
                     Me.defaultval = .defaultval
                     Me.Parent = .Parent
                     Me.ISPK = .ISPK
+                    Me.ColumnType = .ColumnType
+                    Me.IsAutoIncrement = .IsAutoIncrement
 
                 End With
             End If
@@ -361,12 +363,12 @@ Public Class TableBuilder
             Dim i As Integer
             Dim cb As ColumnBuilder
             Dim pkcb As ColumnBuilder = Nothing
-            ' The key column is left out of both lists because the server assigns it. Both loops
-            ' must skip the same columns so the names line up with the placeholders.
+            ' An auto-increment key column is left out of both lists because the server assigns it.
+            ' Both loops must skip the same columns so the names line up with the placeholders.
             For Each col As DataColumn In dt.Columns
                 cb = col.ExtendedProperties.Item("ColumnBuilder")
                 If cb IsNot Nothing Then
-                    If Not cb.ISPK Then
+                    If Not cb.ISPK OrElse Not cb.IsAutoIncrement Then
                         If i = 0 Then
                             s = s + cb.ColumnName
                         Else
@@ -385,7 +387,7 @@ Public Class TableBuilder
             For Each col As DataColumn In dt.Columns
                 cb = col.ExtendedProperties.Item("ColumnBuilder")
                 If cb IsNot Nothing Then
-                    If Not cb.ISPK Then
+                    If Not cb.ISPK OrElse Not cb.IsAutoIncrement Then
 
                         If i = 0 Then
                             s = s + "@" + cb.ColumnName
@@ -471,6 +473,8 @@ Public Class TableBuilder
                 sb += " varchar( " & Size & ") "
             ElseIf Me.ColumnType = DBTYPE.Binary Then
                 sb += " Binary( " & Size & ") "
+            ElseIf Me.ColumnType = DBTYPE.NVarChar OrElse Me.ColumnType = DBTYPE.Char OrElse Me.ColumnType = DBTYPE.NChar OrElse Me.ColumnType = DBTYPE.VarBinary Then
+                sb += " " + Me.ColumnType.ToString + "( " & Size & ") "
 
             Else
                 ' The enum name is used as the SQL type, for example " Id Int  IDENTITY(1,1)  NOT
