@@ -112,7 +112,7 @@ Public Class TWMHolder
                 End If
             End Get
         End Property
-    Private Shared _inst As TWMHolder
+    Private Shared _inst As New TWMHolder
     Private _dict As New Dictionary(Of Type, TypewithMembers)
     Private Const LPROP As String = "lProp"
     Private lstInit As New List(Of String)
@@ -121,6 +121,7 @@ Public Class TWMHolder
     ''' assemblies already loaded are scanned, and each name is scanned once.
     ''' </summary>
     Public Sub InitNamespace(name As String)
+        SyncLock lstInit
         If Not lstInit.Contains(name) Then
             For Each asm As Reflection.Assembly In AppDomain.CurrentDomain.GetAssemblies()
                 If asm.FullName.StartsWith(name) Then
@@ -133,6 +134,7 @@ Public Class TWMHolder
             Next
             lstInit.Add(name)
         End If
+        End SyncLock
     End Sub
     Public Function GetTypeWrapper(stype As Type, Optional buildprop As Boolean = True) As TypewithMembers
         Return PerformAction(Funcs.GetTypeWrapper, New ActionObject(stype, buildprop))
@@ -294,7 +296,7 @@ Public Class TypewithMembers
                 Dim sourceval As Object = pd.PD.GetValue(objSource)
                 Dim targetval As Object = pd.PD.GetValue(objtarget)
                 If sourceval <> targetval Then
-                    serror = pd.PD.Name & " source " & sourceval.ToString & " target " & targetval.ToString
+                    serror = pd.PD.Name & " source " & Convert.ToString(sourceval) & " target " & Convert.ToString(targetval)
                     Return False
                 End If
             End If

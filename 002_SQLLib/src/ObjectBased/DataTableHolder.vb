@@ -11,7 +11,7 @@ Namespace ObjectBased
 Public Class DataTableHolder
 
 
-    Private Shared _inst As DataTableHolder
+    Private Shared _inst As New DataTableHolder
     Private _dict As Dictionary(Of Type, DataTable)
 
     ''' <summary>

@@ -79,7 +79,7 @@ Public Class GarlaNoErrorHandler
     Private _IsServiceStopped As Boolean = False
     Public Const HANDLE_ERRS_IN_DEBUG As Boolean = False
     Private _HANDLE_ERRORS_IN_RELEASE As Boolean
-    Private Shared _inst As GarlaNoErrorHandler
+    Private Shared _inst As New GarlaNoErrorHandler
 
     Public Property HANDLE_ERRORS_IN_RELEASE As Boolean
         Get
