@@ -76,7 +76,9 @@ Public Class SpCreator
                     If val.GetType Is GetType(String) Then
                         ' Minimum size 1, so an empty string still gets a valid size.
                         param.Size = Math.Max(1, val.ToString.Length)
+                        If outputprops.Contains(prop) Then param.Size = -1
                     End If
+                    If TypeOf val Is Byte() AndAlso outputprops.Contains(prop) Then param.Size = -1
                 End If
                 ' A property in both lists becomes one InputOutput parameter, and the output loop
                 ' skips it so the name is not added twice.
@@ -151,7 +153,9 @@ Public Class SpCreator
             Dim defv = GetDefaultvalue(prop.PropertyType)
             prop.SetValue(_obj, defv)
         Else
-            If prop.PropertyType.IsAssignableFrom(val.GetType) Then
+            If prop.PropertyType.IsEnum Then
+                prop.SetValue(_obj, [Enum].ToObject(prop.PropertyType, val))
+            ElseIf prop.PropertyType.IsAssignableFrom(val.GetType) Then
                 prop.SetValue(_obj, val)
             Else
                 Throw New Exception($"Unnasignable type {prop.Name} PropertyType {prop.PropertyType.Name} from {val.GetType.Name}  {val.ToString}")
@@ -168,7 +172,7 @@ Public Class SpCreator
         ElseIf stype Is GetType(Date) Then
             GetDefaultvalue = DateFMT.DATENOTSET
         ElseIf stype Is GetType(Byte()) Then
-            Dim by As Byte = Nothing
+            Dim by As Byte() = {}
             GetDefaultvalue = by
         Else
             GetDefaultvalue = 0
