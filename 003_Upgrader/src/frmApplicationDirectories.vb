@@ -122,6 +122,10 @@ Public Class frmApplicationDirectories
     Private Sub barSave_ItemClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles barSave.ItemClick
 
         Dim serr As String
+        gvDirectoryFiles.CloseEditor()
+        gvDirectoryFiles.UpdateCurrentRow()
+        GridView2.CloseEditor()
+        GridView2.UpdateCurrentRow()
         _di.Serialise(serr)
         If serr <> "" Then
             MsgBox(serr)

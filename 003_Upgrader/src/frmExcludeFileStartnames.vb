@@ -56,6 +56,8 @@ Public Class frmExcludeFileStartnames
     Private Sub barSave_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barSave.ItemClick
         ' This is the only place the directory's exclusion list is written; Exit leaves it as it
         ' was.
+        MyGridView1.CloseEditor()
+        MyGridView1.UpdateCurrentRow()
         _db.ExclusionList = CR.StringWrapper.Getstringlist(swlist)
         Me.DialogResult = DialogResult.OK
         Me.Close()

@@ -57,6 +57,8 @@ Public Class frmExludedfiles
 
 
     Private Sub barSave_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barSave.ItemClick
+        MyGridView1.CloseEditor()
+        MyGridView1.UpdateCurrentRow()
         Dim newList As New List(Of String)
         ' This cast holds because SetDatasource always binds a List(Of StringWrapper).
         Dim stvalue = CType(StringWrapperBindingSource.DataSource, List(Of StringWrapper))

@@ -59,6 +59,8 @@ Public Class frmExtensions
     Private Sub barSave_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barSave.ItemClick
         ' This is the only place _db.Extensions is written. Exit or closing the window leaves it
         ' unchanged.
+        MyGridView1.CloseEditor()
+        MyGridView1.UpdateCurrentRow()
         _db.Extensions = CR.StringWrapper.Getstringlist(Me.swlist)
         DialogResult = Windows.Forms.DialogResult.OK
         Close()

@@ -183,6 +183,11 @@ Namespace XtraGrid
             Next
         End Sub
 
+        ''' <summary>Writes an open editor's value to its row and closes the editor.</summary>
+        Friend Sub CloseEditor()
+            If _grid.IsCurrentCellInEditMode Then _grid.EndEdit()
+        End Sub
+
         Friend ReadOnly Property IsEditing As Boolean
             Get
                 Return _grid.IsCurrentCellInEditMode
@@ -372,6 +377,10 @@ Namespace XtraGrid.Views.Base
             End Get
         End Property
 
+        Public Sub CloseEditor()
+            If _grid IsNot Nothing Then _grid.CloseEditor()
+        End Sub
+
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
 
@@ -439,6 +448,11 @@ Namespace XtraGrid.Views.Base
             Dim bs = If(GridControl Is Nothing, Nothing, TryCast(GridControl.DataSource, BindingSource))
             If bs IsNot Nothing Then bs.ResetBindings(False)
             If GridControl IsNot Nothing Then GridControl.OnDataChanged()
+        End Sub
+
+        ''' <summary>Cell values are written to the row as each editor closes, so this only closes an open one.</summary>
+        Public Sub UpdateCurrentRow()
+            CloseEditor()
         End Sub
 
         ''' <summary>Appends a new item to the list and focuses it.</summary>
