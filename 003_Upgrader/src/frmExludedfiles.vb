@@ -37,7 +37,7 @@ Public Class frmExludedfiles
             lst.Add(dr.StrValue)
         Next
 
-        Dim dfNEv = _df.CloneExluedFilesList()
+        Dim dfNEv = CType(StringWrapperBindingSource.DataSource, List(Of StringWrapper)).ConvertAll(Of String)(Function(w) w.StrValue)
 
 
 
