@@ -43,6 +43,7 @@ Public Class frmLogFile
             If IO.File.Exists(Text) = True Then
                 Try
                     IO.File.Delete(Text)
+                    Me.Close()
                 Catch ex As Exception
                     MsgBox(ex.Message)
                 End Try
