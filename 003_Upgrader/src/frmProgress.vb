@@ -19,11 +19,11 @@ Public Class frmProgress
         If Showlistbox Then
             ' The form ends at the list box bottom when the list is shown; otherwise it is cut at
             ' the list top, leaving only the panel.
-            Me.Height = ListBox1.Height + ListBox1.Top
+            Me.ClientSize = New System.Drawing.Size(Me.ClientSize.Width, ListBox1.Height + ListBox1.Top)
 
         Else
 
-            Me.Height = ListBox1.Top
+            Me.ClientSize = New System.Drawing.Size(Me.ClientSize.Width, ListBox1.Top)
         End If
     End Sub
     Public ReadOnly Property IsUpgraderApp As Boolean Implements SULogic.FileClient.IGrandParent.IsUpgraderApp
