@@ -23,7 +23,8 @@ Partial Class FrmRegistry
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
 		Me.RegistryBindingSource = New System.Windows.Forms.BindingSource()
-		Me.BarManager1 = New DevExpress.XtraBars.BarManager()
+		Me.components = New System.ComponentModel.Container()
+		Me.BarManager1 = New DevExpress.XtraBars.BarManager(Me.components)
 		Me.Bar1 = New DevExpress.XtraBars.Bar()
 		Me.barSave = New DevExpress.XtraBars.BarButtonItem()
 		Me.barExit = New DevExpress.XtraBars.BarButtonItem()

@@ -23,7 +23,8 @@ Partial Class ServiceControl
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.barStatus = New System.Windows.Forms.Label()
-        Me.BarManager1 = New DevExpress.XtraBars.BarManager()
+        Me.components = New System.ComponentModel.Container()
+        Me.BarManager1 = New DevExpress.XtraBars.BarManager(Me.components)
         Me.Bar1 = New DevExpress.XtraBars.Bar()
         Me.sbStart = New DevExpress.XtraBars.BarButtonItem()
         Me.sbStop = New DevExpress.XtraBars.BarButtonItem()

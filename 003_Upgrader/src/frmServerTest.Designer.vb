@@ -22,7 +22,8 @@ Partial Class frmServerTest
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.BarManager1 = New DevExpress.XtraBars.BarManager()
+        Me.components = New System.ComponentModel.Container()
+        Me.BarManager1 = New DevExpress.XtraBars.BarManager(Me.components)
         Me.Bar1 = New DevExpress.XtraBars.Bar()
         Me.barStart = New DevExpress.XtraBars.BarButtonItem()
         Me.barStop = New DevExpress.XtraBars.BarButtonItem()
@@ -35,7 +36,7 @@ Partial Class frmServerTest
         Me.BarSetdirectory = New DevExpress.XtraBars.BarButtonItem()
         Me.BarSetFilewithVersionName = New DevExpress.XtraBars.BarButtonItem()
         Me.ListBox1 = New System.Windows.Forms.ListBox()
-        Me.Timer1 = New System.Windows.Forms.Timer()
+        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
         Me.BarClear = New DevExpress.XtraBars.BarButtonItem()
         CType(Me.BarManager1, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
