@@ -8,8 +8,9 @@ Public Class frmService
 
 
     Public Sub OpenLoggingForm(ByVal spath As String, ByVal loggingclass As CR.Logging.ALogBase) Implements BRILETEC.ServiceControl.ILogFormOpener.OpenLoggingForm
-        Dim frm As New frmLogFile(spath, loggingclass)
-        frm.ShowDialog()
+        Using frm As New frmLogFile(spath, loggingclass)
+            frm.ShowDialog()
+        End Using
     End Sub
     Private Sub barExit_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles barExit.ItemClick
         Me.Close()
@@ -31,12 +32,14 @@ Public Class frmService
     End Sub
 
     Private Sub BarButtonItem1_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles ClentRegistrationLogs.ItemClick
-        Dim dlg As New OpenFileDialog
-        dlg.InitialDirectory = RegClientLogger.Inst.Directorypath
-        ' Cancelling the dialog opens nothing.
-        If dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            Dim frm As New frmLogFile(dlg.FileName, RegClientLogger.Inst)
-            frm.ShowDialog()
-        End If
+        Using dlg As New OpenFileDialog
+            dlg.InitialDirectory = RegClientLogger.Inst.Directorypath
+            ' Cancelling the dialog opens nothing.
+            If dlg.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+                Using frm As New frmLogFile(dlg.FileName, RegClientLogger.Inst)
+                    frm.ShowDialog()
+                End Using
+            End If
+        End Using
     End Sub
 End Class
