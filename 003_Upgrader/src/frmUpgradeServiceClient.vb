@@ -110,12 +110,13 @@ Public Class frmUpgradeServiceClient
     End Sub
 
     Private Sub BarButtonItem1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItem1.ItemClick
-        Dim openFile As New System.Windows.Forms.FolderBrowserDialog
+        Using openFile As New System.Windows.Forms.FolderBrowserDialog
         openFile.SelectedPath = _UpgraderServiceClient.FileClient.GetApplicationDirectory(Me.ApplicationName)
         ' On Cancel, the test path and the caption stay unchanged.
         If (openFile.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             BarAppDirectory.Caption = openFile.SelectedPath
             _UpgraderServiceClient.FileClient.TestDirectoryPath = openFile.SelectedPath
         End If
+        End Using
     End Sub
 End Class
