@@ -40,7 +40,7 @@ Public Class EndByteSplitter
             Next
             ' A tail without an end byte is held for the next call.
             If i > 0 Then
-                _ba = New ByteAppender(newbuff, i)
+                _ba.Append(New ByteAppender(newbuff, i))
             End If
         End If
     End Function
