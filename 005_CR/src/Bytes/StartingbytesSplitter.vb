@@ -51,7 +51,13 @@ Public Class StartingbytesSplitter
                     End If
                 Else
                     IsOK = False
+                    ' The attempt goes on from the longest end of the bytes seen that starts the
+                    ' marker, so "AAB" is still found in "AAAB".
+                    Dim seen = _BegginingBytes.Take(Beginningcount).Concat({bt}).ToArray()
                     Beginningcount = -1
+                    For k = seen.Length - 1 To 1 Step -1
+                        If seen.Skip(seen.Length - k).SequenceEqual(_BegginingBytes.Take(k)) Then Beginningcount = k : Exit For
+                    Next
                     Return True
                 End If
             Else
@@ -96,7 +102,7 @@ Public Class StartingbytesSplitter
                                 lret.Add(cuttotal)
                                 ' After the cut the buffer begins with the marker, so scanning
                                 ' resumes just past it.
-                                i = _BegginingBytes.Length
+                                i = _BegginingBytes.Length - 1
                                 Begtest.Clear()
                             End If
                         End If
