@@ -9,7 +9,7 @@ Module DateExtensions
     End Sub
     <Extension()>
     Function DevExpressLongDate(dt As DateTime) As String
-        Return dt.ToString("{0:dd/MM/yyyy HH:mm:ss}")
+        Return dt.ToString("dd/MM/yyyy HH:mm:ss")
     End Function
 
     <Extension()>
@@ -40,7 +40,7 @@ Module DateExtensions
     ''' <returns></returns>
     ''' <remarks></remarks>
     <Extension()>
-    Function ConvertAusLongDate(dt As DateTime, str As String) As Boolean
+    Function ConvertAusLongDate(ByRef dt As DateTime, str As String) As Boolean
         Return DateTime.TryParseExact(str, "dd/MM/yyyy HH:mm:ss", CultureInfo.InvariantCulture, DateTimeStyles.None, dt)
     End Function
 
@@ -50,7 +50,7 @@ Module DateExtensions
     End Function
     <Extension()>
     Function FiledateTimeFull(sdate As Date) As String
-        Return Format$(sdate, "yyyy_MM_dd_HH_ss")
+        Return Format$(sdate, "yyyy_MM_dd_HH_mm_ss")
     End Function
 
     <Extension()>
@@ -64,7 +64,7 @@ Module DateExtensions
     ''' <returns></returns>
     ''' <remarks></remarks>
     <Extension()>
-    Function ConvertAusExtraLongDate(dt As DateTime, str As String) As Boolean
+    Function ConvertAusExtraLongDate(ByRef dt As DateTime, str As String) As Boolean
         Return DateTime.TryParseExact(str, "dd/MM/yyyy HH:mm:ss.fff", CultureInfo.InvariantCulture, DateTimeStyles.None, dt)
     End Function
 
