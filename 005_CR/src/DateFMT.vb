@@ -112,7 +112,7 @@ Public Class DateFMT
     End Function
 
     Public Shared Function GetFiledateTimeFull(ByVal sdate As Date) As String
-        Return Format(sdate, "yyyy_MM_dd_HH_ss")
+        Return Format(sdate, "yyyy_MM_dd_HH_mm_ss")
     End Function
 
     Public Shared Function GetFiledateTimeWithSeconds(ByVal sdate As Date) As String
