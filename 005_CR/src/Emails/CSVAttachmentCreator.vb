@@ -61,10 +61,11 @@ Public Class CSVAttachmentCreator
             End If
             ' Append mode, but any old file was just deleted, so the file holds only this CSV
             ' text.
-            Dim f As New StreamWriter(_FileName, True)
+            Using f As New StreamWriter(_FileName, True)
             f.Flush()
             f.Write(csvtxt)
             f.Close()
+            End Using
             serr = ""
         Catch ex As Exception
             serr = ex.Message
