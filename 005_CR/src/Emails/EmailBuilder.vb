@@ -111,18 +111,23 @@ Public Class EmailBuilder
 
             Dim client As SmtpClient
             client = New SmtpClient(_EmailserverDetails.SMTPServer)
+            Try
 
-            ' Configures client in place, so the return value is not needed. An unlisted SmptType
-            ' leaves the client as constructed.
-            Buildsmpt(client, _EmailserverDetails)
+                ' Configures client in place, so the return value is not needed. An unlisted SmptType
+                ' leaves the client as constructed.
+                Buildsmpt(client, _EmailserverDetails)
 
-            client.Send(mail)
+                client.Send(mail)
 
-            ' Disposing attachments also closes their content streams, such as the CSV
-            ' MemoryStreams.
-            For Each att As Attachment In mail.Attachments
-                att.Dispose()
-            Next
+            Finally
+                client.Dispose()
+                ' Disposing attachments also closes their content streams, such as the CSV
+                ' MemoryStreams.
+                For Each att As Attachment In mail.Attachments
+                    att.Dispose()
+                Next
+                mail.Dispose()
+            End Try
             LogInDebug("Email Sent " + destination + "  " + message.Subject)
             message.MessageSent = True
             Return True
