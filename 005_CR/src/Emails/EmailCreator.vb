@@ -178,7 +178,9 @@ Namespace Emails
         ''' </summary>
         Public Sub SetSettings(ByVal value As IEmailserverSettings)
             _settings = value
+            Dim oldClient = _client
             _client = New SmptClientHolder(value)
+            If oldClient IsNot Nothing Then oldClient.Dispose()
         End Sub
 
 
