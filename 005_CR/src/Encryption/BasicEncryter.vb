@@ -95,7 +95,7 @@ Public Class BasicEncryter
         Dim ls As New List(Of Integer)
         For i = 0 To stext.Length - 1
             skeyc = skey(keyl)
-            idata = CType(_bg.AscVal(skeyc) + _bg.AscVal(stext(i)), Byte)
+            idata = (CInt(_bg.AscVal(skeyc)) + _bg.AscVal(stext(i))) Mod 254
             idata = CType(idata, Byte)
             ls.Add(idata)
             If keyl >= skey.Length - 1 Then
@@ -169,7 +169,8 @@ Public Class BasicEncryter
         Dim s As String = "ENCRYPTION_KEY_PLACEHOLDER"
         For i = 0 To stext.Length - 1
             Dim bkeyc = s(keyl)
-            idata = CType(_bg.AscVal(bkeyc) + _bg.AscVal(stext(i)), Byte)
+            idata = CInt(_bg.AscVal(bkeyc)) + _bg.AscVal(stext(i))
+            If idata > 255 Then idata -= 255
             If keyl >= s.Length - 1 Then
                 keyl = 0
             Else
@@ -215,7 +216,7 @@ Public Class BasicEncryter
 
         Dim keyl As Integer
         For i = 0 To slen - 1
-            idata = CType(lst(i) - _bg.AscVal(skey(keyl)), Byte)
+            idata = CInt(lst(i)) - _bg.AscVal(skey(keyl))
             If idata < 0 Then
                 idata = 255 + idata
             End If
