@@ -147,9 +147,11 @@ Public Class DateFinder
             Try
                 DirectoryCreator.CreateDirectory(path)
                 Dim xmls As New XmlSerializer(obj.GetType)
-                If File.Exists(path) Then File.Delete(path)
-                Using tw As TextWriter = New StreamWriter(path)
-                    xmls.Serialize(tw, obj)
+                Using ms As New MemoryStream()
+                    Using tw As TextWriter = New StreamWriter(ms)
+                        xmls.Serialize(tw, obj)
+                    End Using
+                    File.WriteAllBytes(path, ms.ToArray())
                 End Using
             Catch ex As Exception
                 serr = ex.Message

@@ -8,10 +8,13 @@ Public Class XMLSerialiseHelper
                                             ByRef serr As String)
         Try
             Dim serializer As New XmlSerializer(GetType(t))
-            Using strm As New FileStream(path, FileMode.Create)
+            Using strm As New MemoryStream()
                 serializer.Serialize(strm, obj)
+                File.WriteAllBytes(path, strm.ToArray())
             End Using
         Catch ex As SerializationException
+            serr = ex.Message
+        Catch ex As InvalidOperationException
             serr = ex.Message
         End Try
     End Sub

@@ -23,11 +23,12 @@ Public Class XMLSerialise
         Try
             DirectoryCreator.CreateDirectory(Me.Path)
             Dim ser As New System.Xml.Serialization.XmlSerializer((obj.GetType))
-            If System.IO.File.Exists(_path) Then
-                System.IO.File.Delete(_path)
-            End If
-            Using tw As System.IO.TextWriter = New System.IO.StreamWriter(_path)
-                ser.Serialize(tw, obj)
+            ' Written in memory first, so a failed write leaves the old file as it was.
+            Using ms As New System.IO.MemoryStream()
+                Using tw As System.IO.TextWriter = New System.IO.StreamWriter(ms)
+                    ser.Serialize(tw, obj)
+                End Using
+                System.IO.File.WriteAllBytes(_path, ms.ToArray())
             End Using
 
         Catch ex As Exception
@@ -76,11 +77,12 @@ Public Class XMLSerialiser
         Try
             DirectoryCreator.CreateDirectory(Me.Path)
             Dim ser As New System.Xml.Serialization.XmlSerializer((obj.GetType))
-            If System.IO.File.Exists(_path) Then
-                System.IO.File.Delete(_path)
-            End If
-            Using tw As System.IO.TextWriter = New System.IO.StreamWriter(_path)
-                ser.Serialize(tw, obj)
+            ' Written in memory first, so a failed write leaves the old file as it was.
+            Using ms As New System.IO.MemoryStream()
+                Using tw As System.IO.TextWriter = New System.IO.StreamWriter(ms)
+                    ser.Serialize(tw, obj)
+                End Using
+                System.IO.File.WriteAllBytes(_path, ms.ToArray())
             End Using
 
         Catch ex As Exception
