@@ -219,12 +219,14 @@ Public MustInherit Class ALog
         MyBase.InitFormLogger(ifrm)
         Dim f As Form = TryCast(ifrm, Form)
         If f IsNot Nothing Then
-            If Not _lstForm.ContainsKey(ifrm.Form.Name) Then
-                _lstForm.Add(ifrm.Form.Name, New OneParameterDelegate(ifrm))
-                _lastform = f
+            SyncLock _lstForm
+                If Not _lstForm.ContainsKey(ifrm.Form.Name) Then
+                    _lstForm.Add(ifrm.Form.Name, New OneParameterDelegate(ifrm))
+                    _lastform = f
 
-                AddHandler f.FormClosing, AddressOf Me.Frm_Closing
-            End If
+                    AddHandler f.FormClosing, AddressOf Me.Frm_Closing
+                End If
+            End SyncLock
 
         End If
     End Sub
@@ -235,14 +237,16 @@ Public MustInherit Class ALog
     ''' </summary>
     Private Sub Frm_Closing(sender As Object, e As CancelEventArgs)
 
-        For Each d As OneParameterDelegate In _lstForm.Values
+        SyncLock _lstForm
+            For Each d As OneParameterDelegate In _lstForm.Values
 
-            If d.Frm Is sender Then
-                ' Leaving the loop is required. Continuing to enumerate after Remove would throw.
-                _lstForm.Remove(d.Frm.Name)
-                Exit For
-            End If
-        Next
+                If d.Frm Is sender Then
+                    ' Leaving the loop is required. Continuing to enumerate after Remove would throw.
+                    _lstForm.Remove(d.Frm.Name)
+                    Exit For
+                End If
+            Next
+        End SyncLock
     End Sub
 
     Public Overrides Sub LogException(info As String, ex As Exception, ParamArray args As Object())
@@ -366,8 +370,11 @@ Public MustInherit Class ALog
     End Sub
 
     Private Sub Logforms(ByVal msg As String, ByRef loggedtoform As String)
-
-        For Each GUIdel As OneParameterDelegate In _lstForm.Values
+        Dim dels As List(Of OneParameterDelegate)
+        SyncLock _lstForm
+            dels = New List(Of OneParameterDelegate)(_lstForm.Values)
+        End SyncLock
+        For Each GUIdel As OneParameterDelegate In dels
             LogToForm(GUIdel, msg)
             loggedtoform = True
 
@@ -384,7 +391,11 @@ Public MustInherit Class ALog
         Dim logged As Boolean = False
 
         Try
-            For Each GUIdel As OneParameterDelegate In _lstForm.Values
+            Dim dels As List(Of OneParameterDelegate)
+            SyncLock _lstForm
+                dels = New List(Of OneParameterDelegate)(_lstForm.Values)
+            End SyncLock
+            For Each GUIdel As OneParameterDelegate In dels
                 LogToForm(GUIdel, msg)
 
                 logged = True
