@@ -54,7 +54,7 @@ Public MustInherit Class ALogBase
 
         OpenFileDialog1.InitialDirectory = Directorypath
         ' Pre-fills the dialog with today's file name without the folder part.
-        OpenFileDialog1.FileName = sFile.Replace(OpenFileDialog1.InitialDirectory, "")
+        OpenFileDialog1.FileName = Path.GetFileName(sFile)
 
         If OpenFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             Return LoadFile(OpenFileDialog1.FileName, ListBox1)
