@@ -11,6 +11,7 @@ Public MustInherit Class FileLogger
     Inherits ALogBase
 
     Protected _del As OneParameterDelegate
+    Private _delForm As Object
 
 
     Protected Sub New()
@@ -21,10 +22,11 @@ Public MustInherit Class FileLogger
 
     Public Overrides Sub InitFormLogger(ifrm As IFormLogger)
         MyBase.InitFormLogger(ifrm)
-        ' Only one form receives messages, and a later call replaces _del. Closing any form
-        ' registered earlier also clears _del.
+        ' Only one form receives messages, and a later call replaces _del. Closing the form
+        ' that currently receives messages clears _del.
         AddHandler ifrm.Form.FormClosing, AddressOf _frm_FormClosing
         _del = New OneParameterDelegate(ifrm)
+        _delForm = ifrm.Form
 
     End Sub
 
@@ -115,11 +117,13 @@ Public MustInherit Class FileLogger
 
     Sub LogtoFile(ByVal spath As String, ByVal message As String)
         Try
-            Using fs As New FileStream(spath, FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
-                Dim sw As New StreamWriter(fs)
-                sw.Write(GetShortTime(Now) & " " & message & ControlChars.CrLf)
-                sw.Flush()
-            End Using
+            SyncLock Me
+                Using fs As New FileStream(spath, FileMode.Append, FileAccess.Write, FileShare.ReadWrite)
+                    Dim sw As New StreamWriter(fs)
+                    sw.Write(GetShortTime(Now) & " " & message & ControlChars.CrLf)
+                    sw.Flush()
+                End Using
+            End SyncLock
 
         Catch ex As Exception
             My.Application.Log.WriteEntry("log fail filepath" & spath & " " & ex.Message)
@@ -129,7 +133,11 @@ Public MustInherit Class FileLogger
     End Sub
 
     Private Sub _frm_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs)
-        _del = Nothing
+        RemoveHandler DirectCast(sender, Form).FormClosing, AddressOf _frm_FormClosing
+        If sender Is _delForm Then
+            _del = Nothing
+            _delForm = Nothing
+        End If
     End Sub
     ''' <summary>
     ''' Deletes every file in the folder by creation time, not only log files. Example: daycount 7
