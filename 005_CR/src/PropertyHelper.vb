@@ -184,7 +184,7 @@ Public Class PropertyHelper
         If stype Is GetType(Integer) Then
             Return 0
         ElseIf stype Is GetType(Short) Then
-            Return 0
+            Return CShort(0)
         ElseIf stype Is GetType(String) Then
             Return ""
         ElseIf stype Is GetType(Boolean) Then
@@ -194,7 +194,7 @@ Public Class PropertyHelper
         ElseIf stype Is GetType(Single) Then
             Return 0
         ElseIf stype Is GetType(Byte) Then
-            Return 0
+            Return CByte(0)
         Else
             Return Nothing
         End If
