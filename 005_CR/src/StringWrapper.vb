@@ -135,7 +135,8 @@ Public Class StringWrapper
         Return lst
     End Function
     Public Overrides Function Equals(obj As Object) As Boolean
-        Dim str As StringWrapper = obj
+        Dim str As StringWrapper = TryCast(obj, StringWrapper)
+        If str Is Nothing Then Return False
         ' Compares the wrapped values, not the wrappers.
         If _obj = str._obj Then
             Return True

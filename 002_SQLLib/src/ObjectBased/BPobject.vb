@@ -322,7 +322,7 @@ Public MustInherit Class Bpobject
 
         ' Objects of different runtime types never compare equal, even when one type derives from
         ' the other.
-        If obj.GetType IsNot Me.GetType Then
+        If obj Is Nothing OrElse obj.GetType IsNot Me.GetType Then
 
             Return False
         End If
