@@ -68,11 +68,13 @@ Public Class SafeList(Of t)
     ''' </summary>
     Public ReadOnly Property Last As t
         Get
-            If syncList.Count > 0 Then
+            SyncLock syncList.SyncRoot
+                If syncList.Count > 0 Then
 
-                Return CType(syncList(syncList.Count - 1), t)
+                    Return CType(syncList(syncList.Count - 1), t)
 
-            End If
+                End If
+            End SyncLock
 
 
         End Get
