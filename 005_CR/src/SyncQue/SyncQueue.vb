@@ -188,6 +188,7 @@ Public Class QueWithDelay
     End Sub
     Public Function GetMessages() As List(Of ITimeable)
         Dim lst As New List(Of ITimeable)
+        SyncLock syncExportQue.SyncRoot
         While syncExportQue.Count > 0
             Dim item As ITimeable = syncExportQue.Peek
             If Now < item.TimeAdded + New TimeSpan(0, 0, 0, 0, _delayms) Then
@@ -197,6 +198,7 @@ Public Class QueWithDelay
             End If
 
         End While
+        End SyncLock
         Return lst
     End Function
     ''' <summary>
@@ -204,10 +206,12 @@ Public Class QueWithDelay
     ''' </summary>
     Public Function GetMessagesNoDelay() As List(Of ITimeable)
         Dim lst As New List(Of ITimeable)
+        SyncLock syncExportQue.SyncRoot
         While syncExportQue.Count > 0
             Dim item As ITimeable = syncExportQue.Peek
             lst.Add(syncExportQue.Dequeue)
         End While
+        End SyncLock
         Return lst
     End Function
    
@@ -257,16 +261,19 @@ Public Class QuewithDelayThread
     End Sub
 
     ''' <summary>
-    ''' Hands all remaining items to the handler at once on the calling thread. The worker loop ends
-    ''' at its next check of _mshutdown.
+    ''' Ends the worker loop and waits for it to finish, then hands all remaining items to the
+    ''' handler at once on the calling thread.
     ''' </summary>
     Public Sub stopMe()
+        _mshutdown = True
+        If _thread IsNot Nothing AndAlso _thread IsNot Thread.CurrentThread Then
+            _thread.Join()
+        End If
         Dim lst As List(Of ITimeable) = qd.GetMessagesNoDelay()
 
         For Each item As ITimeable In lst
             _objh.HandleDelayedObject(item)
         Next
-        _mshutdown = True
 
     End Sub
 
