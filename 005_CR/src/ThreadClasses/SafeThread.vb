@@ -54,6 +54,8 @@ Namespace ThreadClasses
                 ' meantime is refused.
                 _ThreadStatus = ThreadStatus.Starting
                 LogAlways("Starting " & Name & " thread")
+                'reset the event used to signal that a thread has finished
+                _Are = New Threading.ManualResetEvent(False)
                 _th = New Thread(AddressOf Runthread)
                 _th.Start()
             Else
@@ -89,7 +91,7 @@ Namespace ThreadClasses
         Protected Overridable Sub Runthread()
             ' Set on the new thread itself, so the status stays Starting from Start until this
             ' line runs.
-            _ThreadStatus = ThreadStatus.Running
+            If _ThreadStatus = ThreadStatus.Starting Then _ThreadStatus = ThreadStatus.Running
 
 
             'Call a virtual funtion to set stuff up, used to do this
@@ -99,8 +101,6 @@ Namespace ThreadClasses
             OnStart()
 
             LogAlways(Name & " Thread Commenced")
-            'reset the event used to signal that a thread has finished
-            _Are = New Threading.ManualResetEvent(False)
             Try
 
 
@@ -116,7 +116,7 @@ Namespace ThreadClasses
                 'thread has completed, call virtual stop function
                 OnStop()
                 ' Set last, so IsRunningorStarting stays True until OnStop has returned.
-                _ThreadStatus = ThreadStatus.Stopped
+                If _th Is Thread.CurrentThread Then _ThreadStatus = ThreadStatus.Stopped
 
             End Try
 
@@ -227,7 +227,7 @@ Namespace ThreadClasses
         ''' </summary>
         Public ReadOnly Property ShouldReset As Boolean
             Get
-                If Now > _lastReset + ResetPeriod Then
+                If Now > _lastReset Then
                     _lastReset += ResetPeriod
                     Return True
                 Else
@@ -257,7 +257,7 @@ Namespace ThreadClasses
         ''' Finally. They run only when the loop exits normally.
         ''' </summary>
         Protected Sub Runthreadnoex()
-            _ThreadStatus = ThreadStatus.Running
+            If _ThreadStatus = ThreadStatus.Starting Then _ThreadStatus = ThreadStatus.Running
             ' The first reset falls due one ResetPeriod after the thread starts.
             _lastReset = Now + ResetPeriod
 
@@ -268,8 +268,6 @@ Namespace ThreadClasses
             OnStart()
 
             LogAlways(Name & " Thread Commenced")
-            'reset the event used to signal that a thread has finished
-            _Are = New Threading.ManualResetEvent(False)
 
             Do While _ThreadStatus = ThreadStatus.Running
 
@@ -291,12 +289,12 @@ Namespace ThreadClasses
             OnStop()
             ' Reset so that OnFirstThreadRun runs again after the next Start.
             _IsfirstRun = True
-            _ThreadStatus = ThreadStatus.Stopped
+            If _th Is Thread.CurrentThread Then _ThreadStatus = ThreadStatus.Stopped
 
         End Sub
 
         Protected Overridable Sub RunthreadhandleEx()
-            _ThreadStatus = ThreadStatus.Running
+            If _ThreadStatus = ThreadStatus.Starting Then _ThreadStatus = ThreadStatus.Running
             _lastReset = Now + ResetPeriod
 
             'Call a virtual funtion to set stuff up, used to do this
@@ -306,8 +304,6 @@ Namespace ThreadClasses
             OnStart()
 
             LogAlways(Name & " Thread Commenced")
-            'reset the event used to signal that a thread has finished
-            _Are = New Threading.ManualResetEvent(False)
             Try
                 ' Same loop as Runthreadnoex, but the end-of-run steps are in Finally, so they
                 ' also run after an abort.
@@ -338,7 +334,7 @@ Namespace ThreadClasses
                 OnStop()
                 ' Reset so that OnFirstThreadRun runs again after the next Start.
                 _IsfirstRun = True
-                _ThreadStatus = ThreadStatus.Stopped
+                If _th Is Thread.CurrentThread Then _ThreadStatus = ThreadStatus.Stopped
 
             End Try
 
