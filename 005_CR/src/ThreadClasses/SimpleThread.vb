@@ -40,6 +40,8 @@ Namespace ThreadClasses
 
                 _isShutdown = False
                 LogAlways("Starting " & Name & " thread")
+                'reset the event used to signal that a thread has finished
+                _re = New Threading.ManualResetEvent(False)
                 _th = New Threading.Thread(AddressOf Runthread)
                 _th.Start()
             Else
@@ -51,8 +53,6 @@ Namespace ThreadClasses
 
 
             LogAlways(Name & " Thread Commenced")
-            'reset the event used to signal that a thread has finished
-            _re = New Threading.ManualResetEvent(False)
             Try
                 RunWorker()
 
