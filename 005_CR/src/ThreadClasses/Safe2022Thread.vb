@@ -41,6 +41,7 @@ Namespace ThreadClasses
 
             If _IsStoppedorShuttingDown = False Then Exit Sub
             _IsStoppedorShuttingDown = False
+            _re = New Threading.ManualResetEvent(False)
             _th = New Threading.Thread(AddressOf workerFunc)
             _th.Start()
         End Sub
@@ -73,7 +74,6 @@ Namespace ThreadClasses
         End Sub
         Protected Overridable Sub workerFunc()
             OnThreadStart()
-            _re = New Threading.ManualResetEvent(False)
             LogAlways("thread started")
             Try
                 Do

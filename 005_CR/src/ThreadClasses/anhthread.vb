@@ -50,6 +50,7 @@ Namespace ThreadClasses
                 Return
             End If
             _IsStoppedorShuttingDown = False
+            _re = New Threading.ManualResetEvent(False)
             OnStart()
             _th = New Threading.Thread(AddressOf ThreadFunctions)
             _th.Start()
@@ -64,7 +65,6 @@ Namespace ThreadClasses
 
         Protected Overridable Sub ThreadFunctions()
 
-            _re = New Threading.ManualResetEvent(False)
             LogAlways("thread started")
             Try
                 Do
