@@ -125,7 +125,7 @@ Public Class MiscTests
     Public Sub ValidatingObjectRulesReportEachFailure()
         Dim s As New Site With {.Name = "", .Remote = False, .Host = "0123456789", .Count = -1}
         Assert.Equal({"Name:Please choose a site name", "Host:Host is beyond the maximum length of 9",
-                      "Count:", "Users:Please choose at least one user"}, s.Errors.ToArray)
+                      "Count:Count cannot be negative", "Users:Please choose at least one user"}, s.Errors.ToArray)
         s.Name = "Main"
         s.Host = ""
         s.Count = 0

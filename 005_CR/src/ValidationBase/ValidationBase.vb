@@ -86,6 +86,7 @@ Namespace ValidationBase
 
             ' Compared by late binding, so any numeric type works. Zero passes.
             If childobject < 0 Then ' number
+                serr = PropDisplayVal & " cannot be negative"
                 Return False
             End If
             Return True
@@ -129,12 +130,12 @@ Namespace ValidationBase
                 ' The property is read again here, and the value passed in is not used.
                 Dim o = reflectValue(component, _PropertyName)
                 If o Is Nothing Then
-                    serr = "Please enter the " & _salias
+                    serr = "Please enter the " & PropDisplayVal
                     Return False
                 End If
                 Dim ty = o.GetType()
                 If ty Is GetType(String) AndAlso CType(o, String) = "" Then
-                    serr = "Please enter the " & _salias
+                    serr = "Please enter the " & PropDisplayVal
                     Return False
                 End If
             End If
@@ -157,12 +158,12 @@ Namespace ValidationBase
             If Not reflectValue(component, _sconditionprop).Equals(_condValue) Then
                 Dim o = reflectValue(component, _PropertyName)
                 If o Is Nothing Then
-                    serr = "Please enter the " & _salias
+                    serr = "Please enter the " & PropDisplayVal
                     Return False
                 End If
                 Dim ty = o.GetType()
                 If ty Is GetType(String) AndAlso CType(o, String) = "" Then
-                    serr = "Please enter the " & _salias
+                    serr = "Please enter the " & PropDisplayVal
                     Return False
                 End If
             End If
