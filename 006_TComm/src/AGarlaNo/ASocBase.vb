@@ -353,12 +353,13 @@ Namespace AGarlaNo
                                    Optional ipv As IPVersion = IPVersion.Version4
                                 ) As Socket
 
+            Dim soc As Socket = Nothing
             Try
                 Dim ipaddress As IPAddress = Getipaddress(ipv)
                 Dim addrfamily As AddressFamily = IPFunctions.GetaddressFamily(ipv)
                 LogMe("Trying bind on " & ipaddress.ToString & " " &
                                    addrfamily.ToString & " port " & port.ToString)
-                Dim soc As New Socket(addrfamily, SocketType.Stream, ProtocolType.Tcp)
+                soc = New Socket(addrfamily, SocketType.Stream, ProtocolType.Tcp)
                 Dim endPoint1 As New IPEndPoint(ipaddress, port)
                 soc.Bind(endPoint1)
                 ' Up to 100 pending connections may queue before accept.
@@ -368,6 +369,7 @@ Namespace AGarlaNo
             Catch ex As Exception
                 ' Failures, including a Nothing address from Getipaddress, are logged and give
                 ' Nothing; callers must check.
+                soc?.Close()
                 Logex("BindMe", ex, Nothing)
             End Try
 
@@ -383,6 +385,7 @@ Namespace AGarlaNo
                                     Optional ipv As IPVersion = IPVersion.Version4
                                      ) As Socket
 
+            Dim soc As Socket = Nothing
             Try
                 Dim Hst As IPFunctions.CurentHostData = IPFunctions.GetHostdata
                 Dim addrfamily As AddressFamily = IPFunctions.GetaddressFamily(ipv)
@@ -401,7 +404,7 @@ Namespace AGarlaNo
 
                     If ipaddress IsNot Nothing Then
                         LogMe("Trying bind on " & ipaddress.ToString & " " & addrfamily.ToString & " " & ipv.ToString)
-                        Dim soc As New Socket(addrfamily, SocketType.Stream, ProtocolType.Tcp)
+                        soc = New Socket(addrfamily, SocketType.Stream, ProtocolType.Tcp)
                         Dim endPoint1 As New IPEndPoint(ipaddress, port)
                         soc.Bind(endPoint1)
                         'Set backlog, where backlog= 2 means 1 waiting and one conected
@@ -416,6 +419,7 @@ Namespace AGarlaNo
                 End If
 
             Catch ex As Exception
+                soc?.Close()
                 Logex("BindMe", ex, Nothing)
             End Try
 

@@ -211,6 +211,7 @@ Public Class SockServer
             Return True
         Catch ex As Exception
             ei.ex = ex
+            _ListenInfo.soc?.Close()
             Return False
         Finally
             ' Runs on both success and failure, so every bind attempt is reported.
