@@ -34,13 +34,15 @@ Public Class SockServer
 
         Public Sub AddUpdateSocket(soc As Net.Sockets.Socket) Implements ISockDictionary.AddUpdateSocket
             Dim sk = IPFunctions.GetIPAddress(soc)
-            If _dict.ContainsKey(sk) Then
-                ' The old socket is closed before being replaced, so any read still pending on it
-                ' completes with an error.
-                _dict(sk).Updatesoc(soc)
-            Else
-                _dict.Add(sk, _parent.GetNewSocHolder(soc))
-            End If
+            SyncLock _dict
+                If _dict.ContainsKey(sk) Then
+                    ' The old socket is closed before being replaced, so any read still pending on it
+                    ' completes with an error.
+                    _dict(sk).Updatesoc(soc)
+                Else
+                    _dict.Add(sk, _parent.GetNewSocHolder(soc))
+                End If
+            End SyncLock
 
         End Sub
 
@@ -48,7 +50,7 @@ Public Class SockServer
         ''' Entries are only shut down, not removed or closed.
         ''' </summary>
         Public Sub Disconnectall() Implements ISockDictionary.Disconnectall
-            For Each sa In _dict.Values
+            For Each sa In GetAll()
                 If sa.Connected Then
                     sa.Shutdown(Net.Sockets.SocketShutdown.Both)
                 End If
@@ -56,16 +58,17 @@ Public Class SockServer
         End Sub
 
         Public Function getSocket(ipaddress As String) As SocHolder Implements ISockDictionary.getSocket
-            If _dict.ContainsKey(ipaddress) Then
-                Return _dict(ipaddress)
-            End If
+            SyncLock _dict
+                If _dict.ContainsKey(ipaddress) Then
+                    Return _dict(ipaddress)
+                End If
+            End SyncLock
             Return Nothing
         End Function
 
         Public Function getSocket(soc As Net.Sockets.Socket) As SocHolder Implements ISockDictionary.getSocket
             Dim sk = IPFunctions.GetIPAddress(soc)
-            If _dict.ContainsKey(sk) Then Return _dict(sk)
-            Return Nothing
+            Return getSocket(sk)
         End Function
 
         ''' <summary>
@@ -74,10 +77,12 @@ Public Class SockServer
         ''' </summary>
         Public Function GetAll() As IList(Of SocHolder) Implements ISockDictionary.GetAll
             Dim ls As New List(Of SocHolder)
-            For Each sa In _dict.Values
-                ls.Add(sa)
+            SyncLock _dict
+                For Each sa In _dict.Values
+                    ls.Add(sa)
 
-            Next
+                Next
+            End SyncLock
             Return ls
         End Function
     End Class

@@ -121,14 +121,22 @@ Namespace AGarlaNo.Server
                         _ADictBase.AddUpdateSocket(soc)
 
                         StartReceive(soc, AddressOf ReadCallback)
-                        ' Accepting goes on only through this call. It is reached only when
-                        ' ConnectionRequestOK returns True and nothing above has thrown. The state
-                        ' passed here becomes socListen in the next callback.
-                        socListen.BeginAccept(AddressOf OnConnectRequest, _listener)
+                    Else
+                        soc.Close()
                     End If
                 End If
             Catch ex As Exception
                 Logex("OnConnectRequest", ex)
+            Finally
+                ' Accepting goes on only through this call. The state passed here becomes
+                ' socListen in the next callback.
+                If socListen IsNot Nothing AndAlso _ConState.Isconnected Then
+                    Try
+                        socListen.BeginAccept(AddressOf OnConnectRequest, _listener)
+                    Catch ex As Exception
+                        Logex("OnConnectRequest", ex)
+                    End Try
+                End If
             End Try
         End Sub
 
@@ -204,10 +212,13 @@ Namespace AGarlaNo.Server
                 End Property
 
                 ''' <summary>
-                ''' Called when the same key connects again. The previous socket is replaced here
-                ''' without being shut down or closed.
+                ''' Called when the same key connects again. The previous socket is closed and
+                ''' replaced here.
                 ''' </summary>
                 Public Overridable Sub UpdateSoc(soc As Socket)
+                    If _soc IsNot Nothing AndAlso _soc IsNot soc Then
+                        _soc.Close()
+                    End If
                     _soc = soc
                 End Sub
                 ''' <param name="how">Use Socketshow.Both for server shutdown</param>
@@ -274,7 +285,9 @@ Namespace AGarlaNo.Server
                                 ipint As Integer
                                 ) As Boolean
 
-                Return _dict.ContainsKey(ipint)
+                SyncLock _dict
+                    Return _dict.ContainsKey(ipint)
+                End SyncLock
 
             End Function
 
@@ -283,11 +296,13 @@ Namespace AGarlaNo.Server
             ''' </summary>
             Default Public ReadOnly Property GetSH(ipint As Integer) As ASocHolder
                 Get
-                    If _dict.ContainsKey(ipint) Then
-                        Return _dict(ipint)
-                    Else
-                        Return Nothing
-                    End If
+                    SyncLock _dict
+                        If _dict.ContainsKey(ipint) Then
+                            Return _dict(ipint)
+                        Else
+                            Return Nothing
+                        End If
+                    End SyncLock
                 End Get
             End Property
 
@@ -296,21 +311,25 @@ Namespace AGarlaNo.Server
                     sh As ASocHolder)
 
                 ' Duplicate keys are ignored; the first holder stays.
-                If Not _dict.ContainsKey(ipint) Then
-                    _dict.Add(ipint, sh)
-                End If
+                SyncLock _dict
+                    If Not _dict.ContainsKey(ipint) Then
+                        _dict.Add(ipint, sh)
+                    End If
+                End SyncLock
 
             End Sub
 
             Public Overrides Sub AddUpdateSocket(soc As Socket)
                 Dim ipint As Integer = IPFunctions.GetRemoteIntAddress(soc)
-                If _dict.ContainsKey(ipint) Then
-                    ' The existing holder is kept, so state held in a derived holder survives a
-                    ' reconnect.
-                    _dict(ipint).UpdateSoc(soc)
-                Else
-                    _dict.Add(ipint, _parent.GetNewSocHolder(soc))
-                End If
+                SyncLock _dict
+                    If _dict.ContainsKey(ipint) Then
+                        ' The existing holder is kept, so state held in a derived holder survives a
+                        ' reconnect.
+                        _dict(ipint).UpdateSoc(soc)
+                    Else
+                        _dict.Add(ipint, _parent.GetNewSocHolder(soc))
+                    End If
+                End SyncLock
             End Sub
 
             ''' <summary>
@@ -318,16 +337,23 @@ Namespace AGarlaNo.Server
             ''' </summary>
             Public Overrides Sub Disconnectall()
 
-                For Each ash As ASocHolder In _dict.Values
-                    If ash.Connected Then
-                        ash.Shutdown(SocketShutdown.Both)
-                    End If
+                SyncLock _dict
+                    For Each ash As ASocHolder In _dict.Values
+                        If ash.Connected Then
+                            ash.Shutdown(SocketShutdown.Both)
+                        End If
 
-                Next
+                    Next
+                End SyncLock
 
             End Sub
             Public Overrides Sub SendToAll(ba As BawithSoc)
-                For Each sh As ASocHolder In _dict.Values
+                Dim holders As Generic.List(Of ASocHolder)
+                SyncLock _dict
+                    holders = New Generic.List(Of ASocHolder)(_dict.Values)
+                End SyncLock
+                ' Sent outside the lock, as SendBuff can wait on each client.
+                For Each sh As ASocHolder In holders
                     ' The same ba is reused for every client; Soc and the send results are
                     ' overwritten on each pass.
                     ba.Soc = sh.ClientSoc
@@ -342,8 +368,8 @@ Namespace AGarlaNo.Server
                 ' -1 means the text could not be turned into an address; nothing is sent then.
                 ' Addresses not in the table are skipped without logging.
                 If in4 <> -1 Then
-                    If _dict.ContainsKey(in4) Then
-                        Dim sh As ASocHolder = _dict(in4)
+                    Dim sh As ASocHolder = GetSH(in4)
+                    If sh IsNot Nothing Then
                         ba.Soc = sh.ClientSoc
                         _parent.SendBuff(ba)
                     End If
@@ -357,11 +383,13 @@ Namespace AGarlaNo.Server
                 Dim apd As IPFunctions.AddressPort =
                     IPFunctions.GetRemoteAddressPort(soc)
 
-                If _dict.ContainsKey(apd.Address) Then
-                    Return _dict(apd.Address)
-                Else
-                    Return Nothing
-                End If
+                SyncLock _dict
+                    If _dict.ContainsKey(apd.Address) Then
+                        Return _dict(apd.Address)
+                    Else
+                        Return Nothing
+                    End If
+                End SyncLock
 
             End Function
 
@@ -387,18 +415,20 @@ Namespace AGarlaNo.Server
 
                 Dim apd As IPFunctions.AddressPort = IPFunctions.GetRemoteAddressPort(soc)
                 Dim diporssocket As Generic.Dictionary(Of Integer, ADictBase.ASocHolder)
-                If _dict.ContainsKey(apd.Address) Then
-                    diporssocket = _dict(apd.Address)
-                Else
-                    diporssocket = New Generic.Dictionary(Of Integer, ADictBase.ASocHolder)
-                    _dict.Add(apd.Address, diporssocket)
-                End If
-                ' The same address and port reuse the holder, as in ASocketDict.
-                If diporssocket.ContainsKey(apd.Prt) Then
-                    diporssocket(apd.Prt).UpdateSoc(soc)
-                Else
-                    diporssocket.Add(apd.Prt, _parent.GetNewSocHolder(soc))
-                End If
+                SyncLock _dict
+                    If _dict.ContainsKey(apd.Address) Then
+                        diporssocket = _dict(apd.Address)
+                    Else
+                        diporssocket = New Generic.Dictionary(Of Integer, ADictBase.ASocHolder)
+                        _dict.Add(apd.Address, diporssocket)
+                    End If
+                    ' The same address and port reuse the holder, as in ASocketDict.
+                    If diporssocket.ContainsKey(apd.Prt) Then
+                        diporssocket(apd.Prt).UpdateSoc(soc)
+                    Else
+                        diporssocket.Add(apd.Prt, _parent.GetNewSocHolder(soc))
+                    End If
+                End SyncLock
 
             End Sub
 
@@ -407,21 +437,25 @@ Namespace AGarlaNo.Server
             ''' </summary>
             Public Overrides Sub Disconnectall()
 
-                For Each diporssocket As Generic.Dictionary(Of Integer, ASocHolder) In _dict.Values
-                    For Each ash As ASocHolder In diporssocket.Values
-                        If ash.Connected Then
-                            ash.Shutdown(SocketShutdown.Both)
-                        End If
+                SyncLock _dict
+                    For Each diporssocket As Generic.Dictionary(Of Integer, ASocHolder) In _dict.Values
+                        For Each ash As ASocHolder In diporssocket.Values
+                            If ash.Connected Then
+                                ash.Shutdown(SocketShutdown.Both)
+                            End If
+                        Next
                     Next
-                Next
+                End SyncLock
 
             End Sub
             Public Overrides Sub SendToAll(ba As BawithSoc)
-                For Each diporssocket As Generic.Dictionary(Of Integer, ASocHolder) In _dict.Values
-                    For Each sh As ASocHolder In diporssocket.Values
-                        ba.Soc = sh.ClientSoc
-                        _parent.SendBuff(ba)
-                    Next
+                Dim holders As Generic.List(Of ASocHolder)
+                SyncLock _dict
+                    holders = _dict.Values.SelectMany(Function(d) d.Values).ToList()
+                End SyncLock
+                For Each sh As ASocHolder In holders
+                    ba.Soc = sh.ClientSoc
+                    _parent.SendBuff(ba)
                 Next
             End Sub
             ''' <summary>
@@ -434,13 +468,15 @@ Namespace AGarlaNo.Server
 
                 Dim in4 As Integer = IPFunctions.GetIntAddress(ipaddress)
                 If in4 <> -1 Then
-                    If _dict.ContainsKey(in4) Then
-                        ' Every session from this address receives the same ba in turn.
-                        For Each sh As ASocHolder In _dict(in4).Values
-                            ba.Soc = sh.ClientSoc
-                            _parent.SendBuff(ba)
-                        Next
-                    End If
+                    Dim holders As New Generic.List(Of ASocHolder)
+                    SyncLock _dict
+                        If _dict.ContainsKey(in4) Then holders.AddRange(_dict(in4).Values)
+                    End SyncLock
+                    ' Every session from this address receives the same ba in turn.
+                    For Each sh As ASocHolder In holders
+                        ba.Soc = sh.ClientSoc
+                        _parent.SendBuff(ba)
+                    Next
                 End If
 
 
@@ -452,12 +488,14 @@ Namespace AGarlaNo.Server
                     IPFunctions.GetRemoteAddressPort(soc)
 
                 ' AndAlso keeps the inner lookup from running when the address is absent.
-                If _dict.ContainsKey(apd.Address) AndAlso
-                            _dict(apd.Address).ContainsKey(apd.Prt) Then
-                    Return _dict(apd.Address)(apd.Prt)
-                Else
-                    Return Nothing
-                End If
+                SyncLock _dict
+                    If _dict.ContainsKey(apd.Address) AndAlso
+                                _dict(apd.Address).ContainsKey(apd.Prt) Then
+                        Return _dict(apd.Address)(apd.Prt)
+                    Else
+                        Return Nothing
+                    End If
+                End SyncLock
 
             End Function
 
