@@ -68,7 +68,7 @@ Public MustInherit Class ByteQueueWithSocket(Of t)
   Protected Overrides Sub ThreadFunctions()
     If _StartSending Then
       Dim data = _queue.peek
-      While _queue.Count > 0
+      While _StartSending AndAlso _queue.Count > 0
         If Not _soc.IsConnectedandRunning Then Exit Sub
         ' Removed before sending, so an item whose send fails is not put back.
         data = _queue.RemoveFirst()
