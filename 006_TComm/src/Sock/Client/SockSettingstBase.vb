@@ -242,6 +242,9 @@ Public Class ComSockClient
         End Function
 
         Public Sub Close()
+            If _BuffInfSoc.isClosed AndAlso _BuffInfSoc.soc IsNot Nothing Then
+                _BuffInfSoc.soc.Close()
+            End If
             _BuffInfSoc.Close()
         End Sub
 
@@ -336,8 +339,8 @@ Public Class ComSockReconClient
 
         Dim result As Boolean = MyBase.Connectandstart()
 
-        ' The worker starts only once. IsRunning stays True after the worker exits normally, so
-        ' later calls do not start another one.
+        ' The worker starts only when none is alive, so later calls while it runs do not start
+        ' another one.
         If Not _InternalAutoReconnecter.IsRunning Then
             _InternalAutoReconnecter.Start()
         End If
@@ -398,7 +401,7 @@ Public Class ComSockReconClient
         Public ReadOnly Property IsRunning As Boolean
             Get
 
-                Return _th IsNot Nothing
+                Return _th IsNot Nothing AndAlso _th.IsAlive
             End Get
         End Property
 
