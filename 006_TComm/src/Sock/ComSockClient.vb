@@ -141,6 +141,7 @@ Public MustInherit Class ComSocketBase
     ''' </summary>
     Protected _sendData As New SendActionClass(Me)
     Protected _TryRecAfterSend As New TryRecAfterSend(Me)
+    Private _appendHolder As BaseInfoSoc
     Public Overridable Sub BeforeAction(action As SocketAction, bufinfo As BaseInfoSoc)
     End Sub
 
@@ -230,10 +231,13 @@ Public MustInherit Class ComSocketBase
 
 
         ' LastReceive is returned whether or not the second receive got data. Anything it did
-        ' receive is appended to LastReceive's buffer.
+        ' receive is appended to LastReceive's buffer. A full buffer has nothing left to receive.
+        If _settings.ReceiveBuffLen - LastReceive.ByteCount <= 0 Then Return LastReceive
         Dim Cnt As New BaseInfoSoc(LastReceive.soc, New CR.Bytes.ByteAppender(_settings.ReceiveBuffLen - LastReceive.ByteCount))
 
+        _appendHolder = Cnt
         Dim bs As BaseInfoSoc = _TryRecAfterSend.RunAsyncAction(Cnt)
+        _appendHolder = Nothing
         If bs IsNot Nothing Then
             LastReceive.ba.Append(bs.ba)
         End If
@@ -274,7 +278,7 @@ Public MustInherit Class ComSocketBase
                 End If
                 ' A reply from onReadOK is sent at once on this thread, and its result is not
                 ' checked.
-                Dim si As SendInfo = onReadOK(bufinfo)
+                Dim si As SendInfo = If(bufinfo Is _appendHolder, Nothing, onReadOK(bufinfo))
 
                 If si IsNot Nothing Then
 
@@ -452,8 +456,11 @@ Public MustInherit Class ComSocketBase
 
         Public Overrides Function GetBinfosock(basinfo As BaseInfoSoc) As BaseInfoSoc
             Dim sden As SendInfo = TryCast(basinfo, SendInfo)
-            ' A SendInfo supplies its own reply holder. Otherwise a fresh full-size buffer shares
-            ' the sent holder's socket and log text.
+            ' A SendInfo supplies its own reply holder. Otherwise, apart from a second receive being
+            ' appended, a fresh full-size buffer shares the sent holder's socket and log text.
+            If basinfo Is _parent._appendHolder Then
+                Return basinfo
+            End If
             If sden IsNot Nothing Then
                 Return sden.GetReplyInfo(_parent)
             End If
