@@ -68,11 +68,21 @@ Public Class MainPageTests
                 fs.Show()
                 fs.barAddfile.PerformClick()
                 CType(fs.StringWrapperBindingSource.DataSource, List(Of CR.StringWrapper))(0).StrValue = "log"
+                ' A value still in the cell's editor when Save is clicked is saved too.
+                fs.barAddfile.PerformClick()
+                Dim g = fs.MyGridControl1.Controls.OfType(Of DataGridView)().Single()
+                g.CurrentCell = g.Rows(1).Cells(0)
+                g.BeginEdit(True)
+                g.EditingControl.Text = "tmp"
+                g.NotifyCurrentCellDirty(True)
                 fs.barSave.PerformClick()
             End Using
-            df.AllExcludeFilesList = New List(Of String) From {"a.cfg", "b.cfg"}
+            df.AllExcludeFilesList = New List(Of String) From {"a.cfg", "b.cfg", "c.cfg", "d.cfg"}
             Using fx As New Upgrader.frmExludedfiles(df)
                 fx.Show()
+                ' The second delete starts from what the first left.
+                fx.BarDeleteSelected.PerformClick()
+                fx.BarDeleteSelected.PerformClick()
                 fx.barSave.PerformClick()
             End Using
             f.barSave.PerformClick()
@@ -81,8 +91,8 @@ Public Class MainPageTests
         Assert.Equal("App", back.ApplicationName)
         Assert.Equal(appdir, back.FileDirectory)
         Assert.Equal({".dll"}, back.Extensions)
-        Assert.Equal({"log"}, back.ExclusionList)
-        Assert.Equal({"a.cfg", "b.cfg"}, back.AllExcludeFilesList)
+        Assert.Equal({"log", "tmp"}, back.ExclusionList)
+        Assert.Equal({"c.cfg", "d.cfg"}, back.AllExcludeFilesList)
     End Sub
 
     <Fact>
