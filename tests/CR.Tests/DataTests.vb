@@ -32,6 +32,11 @@ Public Class DataTests
         Public Property Port As Integer
     End Class
 
+    <Serializable()>
+    Public Class SpecialSetting
+        Inherits Setting
+    End Class
+
     <Fact>
     Public Sub ByteBuffersAppendPrependAndCut()
         Dim ba As New ByteAppender("abc")
@@ -52,6 +57,9 @@ Public Class DataTests
         Assert.Equal({"a|", "bb|"}, first.Select(Function(b) b.GetString).ToArray)
         Dim second = sp.Split(New ByteAppender("d|"), 2)
         Assert.Equal("cd|", Assert.Single(second).GetString)
+        Assert.Empty(sp.Split(New ByteAppender("ef"), 2))
+        Assert.Empty(sp.Split(New ByteAppender("gh"), 2))
+        Assert.Equal("efghi|", Assert.Single(sp.Split(New ByteAppender("i|"), 2)).GetString)
     End Sub
 
     <Fact>
@@ -60,6 +68,12 @@ Public Class DataTests
         Dim out = sp.Split(New ByteAppender("##a##bb##c"), 10)
         Assert.Equal({"##a", "##bb"}, out.Select(Function(b) b.GetString).ToArray)
         Assert.Equal("##c", sp.Laststring)
+        ' An empty message between two markers, and a marker that starts inside a failed match.
+        sp = New StartingbytesSplitter("##", 100)
+        Assert.Equal({"##a", "##"}, sp.Split(New ByteAppender("##a####b"), 8).Select(Function(b) b.GetString).ToArray)
+        sp = New StartingbytesSplitter("AAB", 100)
+        Assert.Equal("AABxA", Assert.Single(sp.Split(New ByteAppender("AABxAAABy"), 9)).GetString)
+        Assert.Equal("AABy", sp.Laststring)
     End Sub
 
     <Fact>
@@ -89,6 +103,9 @@ Public Class DataTests
         Dim lng = New String("x"c, 45) & "tail"
         Assert.Equal(lng, ben.Decrypt(ben.Encrypt(lng)))
         Assert.Equal("abc", ben.DecryptBytes(ben.EncryptGetBytes("abc")))
+        Dim accented = "C:\Données\café ÿ"
+        Assert.Equal(accented, ben.Decrypt(ben.Encrypt(accented)))
+        Assert.Equal(accented, ben.DecryptBytes(ben.EncryptGetBytes(accented)))
     End Sub
 
     <Fact>
@@ -109,6 +126,10 @@ Public Class DataTests
         CR.General.XMLSerialiseHelper.SerailizetoFile(hp, s, serr)
         Assert.Equal("srv", CR.General.XMLSerialiseHelper.DeSerailize(Of Setting)(hp, serr).Name)
         Assert.Equal("", serr)
+        ' An object the serializer cannot write sets serr and leaves the saved file as it was.
+        CR.General.XMLSerialiseHelper.SerailizetoFile(Of Setting)(hp, New SpecialSetting With {.Name = "new"}, serr)
+        Assert.NotEqual("", serr)
+        Assert.Equal("srv", CR.General.XMLSerialiseHelper.DeSerailize(Of Setting)(hp, serr).Name)
         Directory.Delete(dir, True)
     End Sub
 End Class
