@@ -25,6 +25,14 @@ Public Class DdlAndProcedureTests
         Dim flag = tb.Addcolumn("Flag", SqlDbType.Bit, False)
         Assert.Equal("ALTER TABLE [dbo].[Orders] ADD Note varchar( 200) NULL, Guid uniqueidentifier NOT NULL, Flag Bit NOT NULL",
                      OneSpace(TableBuilder.GeatAddcolssql("Orders", New List(Of TableBuilder.ColumnBuilder) From {note, guid, flag})))
+
+        ' A key without identity is inserted with the other columns, and an NVarChar keeps its size.
+        Dim codes As New TableBuilder("Codes")
+        codes.Addcolumn("Code", SqlDbType.Int, False, 4, True)
+        Dim name = codes.Addcolumn("Name", SqlDbType.NVarChar, True, 40)
+        Assert.Equal("Insert into Codes (Code,Name) Values (@Code,@Name);", TableBuilder.ColumnBuilder.GetAddnewSQL(codes.GetDataTable(Of DataTable)(True)))
+        Assert.Equal("ALTER TABLE [dbo].[Codes] ADD Name NVarChar( 40) NULL",
+                     OneSpace(TableBuilder.GeatAddcolssql("Codes", New List(Of TableBuilder.ColumnBuilder) From {name})))
     End Sub
 
     Public Class Job
