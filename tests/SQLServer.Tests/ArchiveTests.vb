@@ -179,6 +179,9 @@ Public Class ArchiveTests
 
         Dim span = rep.Runquery(Of ArchOrder)(New ArchOrder().SqlData, #2/12/2024#, #3/2/2024#)
         Assert.Equal({21, 22, 23, 24, 31, 32, 33, 34}, span.Select(Function(o) o.Status).OrderBy(Function(s) s))
+        ' A span that holds the whole of February's table reads that table too.
+        span = rep.Runquery(Of ArchOrder)(New ArchOrder().SqlData, #2/1/2024#, #2/28/2024#)
+        Assert.Equal({21, 22, 23, 24, 31, 32, 33, 34}, span.Select(Function(o) o.Status).OrderBy(Function(s) s))
         Dim byId = New ArchOrder().SqlData
         byId.Where("PrimaryKey", 3)
         Assert.Equal({13}, rep.RunqueryById(Of ArchOrder)(byId, 3).Select(Function(o) o.Status))
