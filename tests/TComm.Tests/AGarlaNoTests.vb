@@ -9,10 +9,15 @@ Public Class AGarlaNoTests
     ''' <summary>Answers "ECHO:" and the bytes received.</summary>
     Public Class DictEcho
         Inherits ASocServerwithDict
+        Public Rejects As Integer
         Public Sub New(port As Integer)
             MyBase.New(Srv(port))
             Logger = New MemLog
         End Sub
+        Public Overrides Function ConnectionRequestOK(soc As Socket, sremoteip As String) As Boolean
+            Rejects -= 1
+            Return Rejects < 0
+        End Function
         Public Overrides Function GetNewSocHolder(soc As Socket) As ADictBase.ASocHolder
             Return New Holder(soc, _ADictBase)
         End Function
@@ -44,9 +49,13 @@ Public Class AGarlaNoTests
     <Fact>
     Public Sub DictServerRepliesSendsToAllAndToOneAddress()
         Dim port = FreePort()
-        Dim srv As New DictEcho(port)
+        Dim srv As New DictEcho(port) With {.Rejects = 1}
         Assert.True(srv.Connect())
         Try
+            ' A rejected connection is closed, and the next one is still taken.
+            Using rejected As New TcpClient("127.0.0.1", port)
+                Assert.Equal("", ReadUntil(rejected, "x"))
+            End Using
             Using cl As New TcpClient("127.0.0.1", port)
                 Write(cl, "hi")
                 Assert.Equal("ECHO:hi", ReadUntil(cl, "ECHO:hi"))
