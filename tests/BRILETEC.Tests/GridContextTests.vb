@@ -67,6 +67,10 @@ Public Class GridContextTests
             gv.FocusedRowHandle = 2
             Assert.False(del.Enabled)
             Assert.True(edit.Enabled)
+            ' Back on row a the button and its menu entry return.
+            gv.FocusedRowHandle = 0
+            Assert.True(del.Enabled)
+            Assert.Equal({"Add", "Edit a", "Delete  a"}, gv.RaisePopupMenuShowing(0, True).Items.Select(Function(m) m.Caption).ToArray())
         End Using
     End Sub
 End Class
