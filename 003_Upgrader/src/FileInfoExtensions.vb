@@ -31,14 +31,12 @@ Module FileInfoExtensions
 
     <System.Runtime.CompilerServices.Extension>
     Public Function Combine(fi As FileInfo, dir As DirectoryInfo) As FileInfo
-        Dim newname = Path.Combine(dir.FullName, fi.Name)
-        Return New FileInfo(newname)
+        Return New FileInfo(Path.Combine(dir.FullName, fi.Name))
     End Function
 
     <System.Runtime.CompilerServices.Extension>
     Public Function Combine(fi As FileInfo, dir As String) As FileInfo
-        Dim newname = Path.Combine(dir, fi.Name)
-        Return New FileInfo(newname)
+        Return New FileInfo(Path.Combine(dir, fi.Name))
     End Function
 
     <System.Runtime.CompilerServices.Extension>

@@ -1,17 +1,17 @@
 Public Class ProgressShower
 
-    Public Sub ShowProgress(apd As SULogic.ProcessStarter.StartupArguments, Optional viewlistview As Boolean = False)
+    Public Sub ShowProgress(startup As SULogic.ProcessStarter.StartupArguments, Optional showlistbox As Boolean = False)
         ' Each ShowDialog blocks until its form closes, so the progress window appears only after
         ' the notice is dismissed.
-        If apd.bshowdialog Then
-            Dim frm As New frmMessageBox(apd.ApplicationName)
+        If startup.bshowdialog Then
+            Dim frm As New frmMessageBox(startup.ApplicationName)
             frm.ShowDialog()
             Threading.Thread.Sleep(3000)
-            Dim frm1 As New frmProgress(apd, viewlistview)
+            Dim frm1 As New frmProgress(startup, showlistbox)
             frm1.ShowDialog()
         Else
             Threading.Thread.Sleep(5000)
-            Dim f = New SULogic.Progressbar.EmptyProgress(apd)
+            Dim f = New SULogic.Progressbar.EmptyProgress(startup)
             f.Run()
 
         End If

@@ -222,10 +222,9 @@ Public Class frmApplicationDirectories
     End Sub
 
     ''' <summary>
-    ''' Despite its name, this handles the Test Event button and passes the focused row's
-    ''' ApplicationName.
+    ''' Passes the focused row's ApplicationName.
     ''' </summary>
-    Private Sub BarButtonItem1_ItemClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles BarEvent.ItemClick
+    Private Sub BarEvent_ItemClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles BarEvent.ItemClick
         Dim df As DirectoryFiles = _contextdf.Getobject(e)
         If df IsNot Nothing Then
             SULogic.Events.SetEventWaitHandleMsgbox(df.ApplicationName)
@@ -235,7 +234,7 @@ Public Class frmApplicationDirectories
     ''' <summary>
     ''' Handles the "check files" button, which is hidden from the toolbar.
     ''' </summary>
-    Private Sub BarButtonItem1_ItemClick_1(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles BarButtonItem1.ItemClick
+    Private Sub BarButtonItem1_ItemClick(ByVal sender As Object, ByVal e As ItemClickEventArgs) Handles BarButtonItem1.ItemClick
         Dim df As DirectoryFiles = _contextdf.Getobject(e)
         Dim frm As New frmCompare(df)
         frm.ShowDialog()

@@ -52,7 +52,7 @@ Public Class frmApplicationOnClientApp
     Public Sub AfterFinalShutdown() Implements IGrandParent.AfterFinalShutdown
 
     End Sub
-    Private Sub frmServerTest_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmApplicationOnClientApp_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         AllowLog = True
         ServerUploadSettings.Deserialise()
         _App = New ApplicationOnClientApp()

@@ -50,9 +50,9 @@ Public Class frmApplicationOnMainApp
     Public Sub AfterFinalShutdown() Implements FileClient.IGrandParent.AfterFinalShutdown
 
     End Sub
-    Private Sub frmServerTest_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmApplicationOnMainApp_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         AllowLog = True
-        Dim s = ServerUploadSettings.Deserialise
+        ServerUploadSettings.Deserialise()
         _App = New SULogic.ParentApps.Application.ApplicationOnMainApp
 
         DirectoryPathInfo.Deserialise(False, False)

@@ -61,7 +61,7 @@ Public Class frmClientServiceTest
 
     End Sub
 
-    Private Sub frmServerTest_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frmClientServiceTest_Load(sender As Object, e As EventArgs) Handles Me.Load
         AllowLog = True
         ' Upload settings are loaded before the client is built, and directory paths before Init.
         ServerUploadSettings.Deserialise()

@@ -48,13 +48,12 @@ Public Class frmClient_in_ApplicationService
 
     End Sub
 
-    Private Sub frmServerTest_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frmClient_in_ApplicationService_Load(sender As Object, e As EventArgs) Handles Me.Load
         AllowLog = True
         ServerUploadSettings.Deserialise()
         ' The form logger is attached before the client is built and initialised, so messages
-        ' logged during setup can reach the list. CType throws if the logger instance is not a
-        ' FileLogger.
-        CType(Logging.UpgradeLogger.Inst, FileLogger).InitFormLogger(Me)
+        ' logged during setup can reach the list.
+        Logging.UpgradeLogger.Inst.InitFormLogger(Me)
         _App = New ParentApps.ApplicationService.Client_in_ApplicationService(Me)
         DirectoryPathInfo.Deserialise(False, False)
         _App.Init(Logging.UpgradeLogger.Inst, Me)

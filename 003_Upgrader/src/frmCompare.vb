@@ -33,7 +33,7 @@ Public Class frmCompare
         BteAndFileFunctions_FilediffsBindingSource.ResetBindings(False)
     End Sub
 
-    Private Sub bardelete_ItemClick(sender As Object, e As ItemClickEventArgs) Handles barAddfile2.ItemClick
+    Private Sub barAddfile2_ItemClick(sender As Object, e As ItemClickEventArgs) Handles barAddfile2.ItemClick
         Dim diag As New OpenFileDialog
         ' The second file's dialog opens in FD.fi's folder when that is set, else in
         ' _df.FileDirectory.
@@ -54,7 +54,7 @@ Public Class frmCompare
         End Get
     End Property
 
-    Private Sub BarButtonItem1_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bargetResult.ItemClick
+    Private Sub bargetResult_ItemClick(sender As Object, e As ItemClickEventArgs) Handles bargetResult.ItemClick
         ' Runs on whatever names FD holds; the reset after it shows the results in the bound fields.
         Me.FD.GetResults()
         BteAndFileFunctions_FilediffsBindingSource.ResetBindings(False)

@@ -16,7 +16,7 @@ Public Class frmExcludeFileStartnames
 
     End Sub
 
-    Private Sub frmExcludeFiles_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmExcludeFileStartnames_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         _csw = New GridUtilities.GridViewcontext(Of StringWrapper)(MyGridView1)
         _csw.AddButtons(False, Me.barAddfile, False)
         _csw.AddButtons(True, Me.bardelete, True)
@@ -35,7 +35,7 @@ Public Class frmExcludeFileStartnames
         End Set
     End Property
 
-    Private Sub barAddfilewithversion_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barAddfile.ItemClick
+    Private Sub barAddfile_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barAddfile.ItemClick
         ' The list raises no change events, so the grid is refreshed by hand after each edit.
         swlist.Add(New StringWrapper(""))
         MyGridView1.RefreshData()

@@ -27,29 +27,29 @@ Public Class frmExludedfiles
 
     Private Sub BarDeleteSelected_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarDeleteSelected.ItemClick
         Dim lst As New List(Of String)
-        Dim dr As StringWrapper
+        Dim sw As StringWrapper
 
         ' Copy the values out first, because row handles refer to the current data source and are
         ' stale after SetDatasource.
         Dim selection = MyGridView1.GetSelectedRows
         For Each row In selection
-            dr = CObj(MyGridView1.GetRow(row))
-            lst.Add(dr.StrValue)
+            sw = MyGridView1.GetRow(row)
+            lst.Add(sw.StrValue)
         Next
 
-        Dim dfNEv = CType(StringWrapperBindingSource.DataSource, List(Of StringWrapper)).ConvertAll(Of String)(Function(w) w.StrValue)
+        Dim remaining = CType(StringWrapperBindingSource.DataSource, List(Of StringWrapper)).ConvertAll(Of String)(Function(w) w.StrValue)
 
 
 
         For Each str As String In lst
             ' Remove drops only the first match, so duplicates of a selected value stay in the
             ' list.
-            If dfNEv.Contains(str) Then
-                dfNEv.Remove(str)
+            If remaining.Contains(str) Then
+                remaining.Remove(str)
             End If
         Next
 
-        SetDatasource(dfNEv)
+        SetDatasource(remaining)
 
 
         MyGridView1.RefreshData()

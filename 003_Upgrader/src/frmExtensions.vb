@@ -13,7 +13,7 @@ Public Class frmExtensions
 
     End Sub
 
-    Private Sub frmExcludeFiles_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmExtensions_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         _csw = New BRILETEC.GridUtilities.GridViewcontext(Of CR.StringWrapper)(MyGridView1)
         _csw.AddButtons(False, Me.barAddfile, False)
         _csw.AddButtons(True, Me.bardelete, True)
@@ -36,7 +36,7 @@ Public Class frmExtensions
         End Set
     End Property
 
-    Private Sub barAddfilewithversion_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barAddfile.ItemClick
+    Private Sub barAddfile_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barAddfile.ItemClick
         ' The list raises no change events, so the grid must be refreshed by hand after every
         ' edit.
         swlist.Add(New CR.StringWrapper(""))

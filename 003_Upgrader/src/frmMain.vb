@@ -68,7 +68,6 @@ Public Class frmMain
         InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        Dim rnd As New Random
 
 
     End Sub

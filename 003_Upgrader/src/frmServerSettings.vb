@@ -11,10 +11,9 @@ Public Class frmServerSettings
     Protected Overridable Sub ShowOptions()
         Me.ItemForRunServiceAsServer.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Always
     End Sub
-    Private Sub frmClientSettings_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frmServerSettings_Load(sender As Object, e As EventArgs) Handles Me.Load
         ShowOptions()
-        Dim st As SULogic.ServerUploadSettings = SULogic.ServerUploadSettings.Deserialise
-        ServerUploadsettingsBindingSource.DataSource = st
+        ServerUploadsettingsBindingSource.DataSource = SULogic.ServerUploadSettings.Deserialise
         Me.ControlBox = True
 
     End Sub

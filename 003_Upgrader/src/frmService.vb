@@ -31,7 +31,7 @@ Public Class frmService
         Me.ServiceControl1.refreshService()
     End Sub
 
-    Private Sub BarButtonItem1_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles ClentRegistrationLogs.ItemClick
+    Private Sub ClentRegistrationLogs_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles ClentRegistrationLogs.ItemClick
         Using dlg As New OpenFileDialog
             dlg.InitialDirectory = RegClientLogger.Inst.Directorypath
             ' Cancelling the dialog opens nothing.

@@ -12,7 +12,7 @@ Public Class frmSettingsFilepath
         End If
     End Sub
 
-    Private Sub FrmUpgraderPathSetting_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmSettingsFilepath_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim regInfo As New Reg
         regInfo.ShouldWrite = False
         regInfo.UpgraderSettingsPath = SULogic.DirectoryPathInfo.UpgraderSettingsPath

@@ -63,7 +63,7 @@ Public Class frmUpgradeServiceClient
 #End Region
 
 
-    Private Sub frmServerTest_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmUpgradeServiceClient_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         AllowLog = True
         Deserialise()
         ' Registered before the client is created and initialised, so messages raised during Init

@@ -102,7 +102,7 @@ Public Class frmUpgraderDirectories
 
     End Sub
 
-    Private Sub barexclusions_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barexclusionStartNames.ItemClick
+    Private Sub barexclusionStartNames_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barexclusionStartNames.ItemClick
         Dim _directory = _di.Upgrader
         If _directory Is Nothing Then Exit Sub
         Dim f As New frmExcludeFileStartnames(_directory)
@@ -132,19 +132,19 @@ Public Class frmUpgraderDirectories
 
     End Sub
 
-    Private Sub BarButtonItem1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarExploreDirectory.ItemClick
+    Private Sub BarExploreDirectory_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarExploreDirectory.ItemClick
         Dim _dir = _di.Upgrader.FileDirectory
 
         Call System.Diagnostics.Process.Start("explorer.exe", String.Format("/n, /e, {0}", _dir))
 
     End Sub
 
-    Private Sub BarButtonItem1_ItemClick_1(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barcheck.ItemClick
+    Private Sub barcheck_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barcheck.ItemClick
         Dim f As New frmCompare(_di.Upgrader)
         f.ShowDialog()
     End Sub
 
-    Private Sub barexclusions_ItemClick_1(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barexclusions.ItemClick
+    Private Sub barexclusions_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles barexclusions.ItemClick
         Dim _f As New frmExludedfiles(_di.Upgrader)
         _f.ShowDialog()
     End Sub
