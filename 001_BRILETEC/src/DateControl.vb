@@ -67,7 +67,7 @@ Public Class DateControl
         Set(value As BarSubItem)
             _BarStartDay = value
             If value IsNot Nothing Then
-                LoadStartingDays2()
+                LoadStartingDays()
             End If
         End Set
     End Property
@@ -81,9 +81,9 @@ Public Class DateControl
     ''' Failures are ignored, so the caller gets no sign that nothing was saved.
     ''' </summary>
     Public Sub Serialise()
-        Dim dset = DirectCast(StartEndTimesBindingSource.DataSource, StartEndTimes)
+        Dim times = DirectCast(StartEndTimesBindingSource.DataSource, StartEndTimes)
         Try
-            _ser.Serialise(dset)
+            _ser.Serialise(times)
         Catch ex As Exception
             'do nothing
         End Try
@@ -93,13 +93,13 @@ Public Class DateControl
     ''' Any failure, such as a missing or unreadable file, gives Nothing.
     ''' </summary>
     Private Function Deserialise() As StartEndTimes
-        Dim sqs As StartEndTimes
+        Dim times As StartEndTimes
         Try
-            sqs = _ser.Deserialise(Of StartEndTimes)()
+            times = _ser.Deserialise(Of StartEndTimes)()
         Catch ex As Exception
-            sqs = Nothing
+            times = Nothing
         End Try
-        Return sqs
+        Return times
     End Function
 
     Public Sub GetSerialisedStartEndTimes()
@@ -147,18 +147,18 @@ Public Class DateControl
     End Sub
 
 
-    Private Sub LoadStartingDays2()
+    Private Sub LoadStartingDays()
         ' This fills the menu only when it is empty, so assigning BarStartDay and then running
         ' Load does not add the entries twice.
         If _BarStartDay IsNot Nothing AndAlso _BarStartDay.ItemLinks.Count <= 0 Then
 
 
             For Each sdt In getDateList()
-                Dim tby As New BarButtonItem
-                tby.Caption = sdt.Datename
-                tby.Tag = sdt
-                _BarStartDay.AddItem(tby)
-                AddHandler tby.ItemClick, AddressOf bbiBarStartDay_ItemClick
+                Dim bbi As New BarButtonItem
+                bbi.Caption = sdt.Datename
+                bbi.Tag = sdt
+                _BarStartDay.AddItem(bbi)
+                AddHandler bbi.ItemClick, AddressOf bbiBarStartDay_ItemClick
             Next
         End If
 
@@ -198,7 +198,7 @@ Public Class DateControl
 
 
     ''' <summary>
-    ''' Tag holds the StartDatetime set in LoadStartingDays2.
+    ''' Tag holds the StartDatetime set in LoadStartingDays.
     ''' </summary>
     Private Sub bbiBarStartDay_ItemClick(sender As Object, e As ItemClickEventArgs)
         Dim bbi As BarButtonItem = CType(e.Item, BarButtonItem)
@@ -241,8 +241,7 @@ Public Class DateControl
     End Sub
 
     Private Sub setPeriodfromStart(buttontext As String)
-        Dim bb_periodtext As String = buttontext
-        Dim bpts As String() = bb_periodtext.Split(" "c)
+        Dim bpts As String() = buttontext.Split(" "c)
         _BarPeriodTimes.Caption = "One " & bpts(1)
     End Sub
 
@@ -393,7 +392,7 @@ Public Class DateControl
     ''' </summary>
     Private Sub DateControl_Load(sender As Object, e As EventArgs) Handles Me.Load
         GetSerialisedStartEndTimes()
-        LoadStartingDays2()
+        LoadStartingDays()
 
         SetNearestPeriod()
         Me.SetDateFooter()

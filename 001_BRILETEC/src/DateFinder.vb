@@ -49,12 +49,10 @@ Public Class DateFinder
             Return dirpath
         End Function
         Private Function GetRdatespath() As String
-            Dim yr = GetBasepath()
-            Return yr & "_DateFinder.xml"
+            Return GetBasepath() & "_DateFinder.xml"
         End Function
         Private Function GetPholderserpath() As String
-            Dim yr = GetBasepath()
-            Return yr & "_DTInfo.xml"
+            Return GetBasepath() & "_DTInfo.xml"
         End Function
         Friend Sub Deserialise()
             With _parent
@@ -291,16 +289,16 @@ Public Class DateFinder
             Return Me._PeriodHolder
         End Get
         Set(value As IPeriodHolder)
-            Dim bp As Boolean
+            Dim isFirstHolder As Boolean
             ' Setup runs only the first time a holder is assigned. Later assignments swap the
             ' holder without reloading or adding handlers.
-            If Me._PeriodHolder Is Nothing Then bp = True
+            If Me._PeriodHolder Is Nothing Then isFirstHolder = True
             Me._PeriodHolder = value
-            If bp AndAlso Me._PeriodHolder IsNot Nothing Then
+            If isFirstHolder AndAlso Me._PeriodHolder IsNot Nothing Then
                 ' Restore saved captions and tags before the menus are filled.
                 _SerialHolder.Deserialise()
                 LoadPeriods()
-                LoadStartingDays2()
+                LoadStartingDays()
                 If Not value.BarNext Is Nothing Then
                     AddHandler value.BarNext.ItemClick, AddressOf bbinext_ItemClick
                 End If
@@ -332,7 +330,7 @@ Public Class DateFinder
 
         Return ret
     End Function
-    Private Sub LoadStartingDays2()
+    Private Sub LoadStartingDays()
         With _PeriodHolder
             ' Skip if the menu already has links, so repeated calls do not duplicate entries.
             If _PeriodHolder Is Nothing OrElse .BarStartDay Is Nothing OrElse .BarStartDay.ItemLinks.Count > 0 Then Exit Sub

@@ -232,11 +232,9 @@ Public Class EditorBuilder
         ' Exact type match, so subclasses of LookUpEdit or SpinEdit are skipped.
         If ctl.GetType = GetType(DevExpress.XtraEditors.LookUpEdit) Then
             Dim lue = DirectCast(ctl, DevExpress.XtraEditors.LookUpEdit)
-            Dim cname = ctl.Name
             Dim spropname As String
 
             For Each bnd As Binding In lue.DataBindings
-                Dim eb = lue.DataBindings("EditValue")
 
                 ' Only the EditValue binding names the property that drives the lookup.
                 If bnd.PropertyName = "EditValue" Then
@@ -364,8 +362,7 @@ Public Class EditorBuilder
         Return ld
     End Function
     Protected Overridable Function GetList(service As CR.IGetAllerByName, iname As CR.INameObject, sproperty As String) As IList
-        Dim lst = service.GetAllByOrderFromObj(iname)
-        Return lst
+        Return service.GetAllByOrderFromObj(iname)
     End Function
    
 End Class

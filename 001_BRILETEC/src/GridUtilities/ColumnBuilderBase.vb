@@ -59,7 +59,7 @@ Public MustInherit Class ColumnBuilderBase
         Public Name As String
         Private _Caption As String = ""
         Private _FormatString As String = ""
-        Private _FormatType As FormatType = 0
+        Private _FormatType As FormatType = FormatType.None
         ''' <summary>
         ''' visindex is the index given to this column and, on return, the next free one. For
         ''' example, 3 goes in and 4 comes out.

@@ -94,36 +94,35 @@ Public MustInherit Class CustomSummaryDict
     Private WithEvents GridView1 As GridView
     Private Sub GridView1_CustomSummaryCalculate(sender As Object, e As CustomSummaryEventArgs) Handles GridView1.CustomSummaryCalculate
         Dim view As GridView = TryCast(sender, GridView)
-        Dim scn As ISummaryCalcer = Nothing
+        Dim calcer As ISummaryCalcer = Nothing
         If e.IsGroupSummary Then
             Dim gsi As GridGroupSummaryItem = TryCast(e.Item, GridGroupSummaryItem)
             If _dictgroup.ContainsKey(gsi.FieldName) Then
-                scn = _dictgroup(gsi.FieldName)
+                calcer = _dictgroup(gsi.FieldName)
 
-                Dim i = e.Item
                 ' DevExpress calls Start once, Calculate for each row, then Finalize, whose value
                 ' becomes the displayed summary.
                 Select Case e.SummaryProcess
                     Case CustomSummaryProcess.Start
-                        scn.Start()
+                        calcer.Start()
                     Case CustomSummaryProcess.Calculate
-                        scn.Incvalues(view, e)
+                        calcer.Incvalues(view, e)
                     Case CustomSummaryProcess.Finalize
-                        e.TotalValue = scn.getvalue
+                        e.TotalValue = calcer.getvalue
                 End Select
             End If
         ElseIf e.IsTotalSummary Then
             Dim tsi As GridColumnSummaryItem = TryCast(e.Item, GridColumnSummaryItem)
             If _dicttotal.ContainsKey(tsi.FieldName) Then
-                scn = _dicttotal(tsi.FieldName)
+                calcer = _dicttotal(tsi.FieldName)
                 Select Case e.SummaryProcess
 
                     Case CustomSummaryProcess.Start
-                        scn.Start()
+                        calcer.Start()
                     Case CustomSummaryProcess.Calculate
-                        scn.Incvalues(view, e)
+                        calcer.Incvalues(view, e)
                     Case CustomSummaryProcess.Finalize
-                        e.TotalValue = scn.getvalue
+                        e.TotalValue = calcer.getvalue
                 End Select
 
             End If

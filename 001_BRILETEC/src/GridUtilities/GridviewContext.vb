@@ -35,13 +35,13 @@ Public Class GridViewcontext(Of t As Class)
     ''' ShouldEnableorAdd allows it, and button.Tag is set to the clicked row either way.
     ''' </summary>
     Private Sub _gv_PopupMenuShowing(sender As Object, e As DevExpress.XtraGrid.Views.Grid.PopupMenuShowingEventArgs) Handles _gv.PopupMenuShowing
-        Dim ba As Boolean
+        Dim shouldAdd As Boolean
         If e.HitInfo.InDataRow Then
             Dim obj As t = _gv.GetRow(e.HitInfo.RowHandle)
             e.Menu = New GridViewMenu(_gv)
             For Each b In _lstbt
-                b.SetmuObject(obj, ba)
-                If ba Then
+                b.SetmuObject(obj, shouldAdd)
+                If shouldAdd Then
                     b.Addtomenu(e)
                 End If
             Next
@@ -105,7 +105,7 @@ Public Class GridViewcontext(Of t As Class)
             Else
                 ' Only edit buttons on objects implementing CR.INameObject get a name. Delete
                 ' buttons read "Delete  Name" and others read "Caption Name".
-                Dim o = TryCast(CType(obj, Object), CR.INameObject)
+                Dim o = TryCast(obj, CR.INameObject)
                 If o Is Nothing Then
                     Return _ogtext
                 Else
@@ -160,7 +160,7 @@ Public Class GridViewcontext(Of t As Class)
 
         Friend Sub Addtomenu(e As PopupMenuShowingEventArgs)
             ' Relies on e.Menu having just been set to a GridViewMenu.
-            CType(e.Menu, DXSubMenuItem).Items.Add(_mu)
+            e.Menu.Items.Add(_mu)
         End Sub
     End Class
     ''' <summary>

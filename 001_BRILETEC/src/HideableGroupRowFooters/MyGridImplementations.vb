@@ -6,9 +6,9 @@ Imports DevExpress.XtraGrid.Views.Base.ViewInfo
 Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraGrid.Views.Grid.ViewInfo
 Imports System.ComponentModel
-#Region "1 Hide specified group's foother"
+#Region "Hide specified group's foother"
 
-' [4] -Add the MyGridInfoRegistrator, MyGridView and MyGridViewInfo classes
+' Add the MyGridInfoRegistrator, MyGridView and MyGridViewInfo classes
 Namespace HideableGroupRowFooters
     ''' <summary>
     ''' Pairs the view name "MyGridView" with MyGridView and its MyGridViewInfo.
@@ -41,7 +41,7 @@ Namespace HideableGroupRowFooters
         Public ShowGroupFooter As ShowGroupFooterEventHandler
 
         Public Sub New()
-            Me.New(CType(Nothing, GridControl))
+            Me.New(Nothing)
         End Sub
         Public Sub New(ByVal grid As GridControl)
             MyBase.New(grid)
@@ -62,7 +62,7 @@ Namespace HideableGroupRowFooters
     Public Class ShowGroupFooterEventArgs
         Inherits EventArgs
 
-        Private footerLevel_Renamed As Integer
+        Private _footerLevel As Integer
         ''' <summary>
         ''' A footer is shown unless a handler sets Visible to False.
         ''' </summary>
@@ -71,11 +71,11 @@ Namespace HideableGroupRowFooters
         '-Pass a Group Footer Level to the event handler
 
         Public Sub New(ByVal aFooterLevel As Integer)
-            Me.footerLevel_Renamed = aFooterLevel
+            Me._footerLevel = aFooterLevel
         End Sub
         Public ReadOnly Property FooterLevel() As Integer
             Get
-                Return footerLevel_Renamed
+                Return _footerLevel
             End Get
         End Property
         Public Property Visible() As Boolean
@@ -95,7 +95,7 @@ Namespace HideableGroupRowFooters
             MyBase.New(gridView)
         End Sub
 
-        '[5] -Modify the CalcRowFooterInfo method to alter the Group Footer bounds
+        ' Modify the CalcRowFooterInfo method to alter the Group Footer bounds
 
         Protected Overrides Sub CalcRowFooterInfo(ByVal ri As GridRowInfo, ByVal row As GridRow, ByVal nextRow As GridRow)
             ' Lays out this row's footers from the innermost level outward. A level hidden through
@@ -195,7 +195,7 @@ Namespace HideableGroupRowFooters
             ' Walks from the row up through its parents, one level for each footer the base grid
             ' would show.
             For i As Integer = 0 To count - 1
-                '[7] -Raise the ShowGroupFooter event
+                ' Raise the ShowGroupFooter event
                 Dim e As New ShowGroupFooterEventArgs(View.GetRowLevel(currentRowFooterRowHandle))
                 RaiseShowGroupFooter(e)
                 If Not e.Visible Then
@@ -219,46 +219,46 @@ Namespace HideableGroupRowFooters
 End Namespace
 #End Region
 
-#Region "3. Switching between two CurrencyManagers does not send the RowVisibleChanged event"
+#Region "Switching between two CurrencyManagers does not send the RowVisibleChanged event"
 Namespace MyXtraGrid
     Public Class Customer
         Public Sub New()
         End Sub
 
-        Private name_Renamed As String
+        Private _name As String
         Public Property Name() As String
             Get
-                Return name_Renamed
+                Return _name
             End Get
             Set
-                name_Renamed = value
+                _name = value
             End Set
         End Property
-        Private age_Renamed As Integer
+        Private _age As Integer
         Public Property Age() As Integer
             Get
-                Return age_Renamed
+                Return _age
             End Get
             Set
-                age_Renamed = value
+                _age = value
             End Set
         End Property
-        Private weight_Renamed As Integer
+        Private _weight As Integer
         Public Property Weight() As Integer
             Get
-                Return weight_Renamed
+                Return _weight
             End Get
             Set
-                weight_Renamed = value
+                _weight = value
             End Set
         End Property
-        Private height_Renamed As Integer
+        Private _height As Integer
         Public Property Height() As Integer
             Get
-                Return height_Renamed
+                Return _height
             End Get
             Set
-                height_Renamed = value
+                _height = value
             End Set
         End Property
     End Class

@@ -10,8 +10,7 @@ Namespace NewStuff
         ''' </summary>
         Private Shared Function CreateEnumWrapperLD(Of t)() As EditorBuilder.ListData
             Dim ld As EditorBuilder.ListData = New EditorBuilder.ListData()
-            Dim tt As Type = GetType(t)
-            ld.Lst = EnumWrapper.CreateListFromEnum(tt)
+            ld.Lst = EnumWrapper.CreateListFromEnum(GetType(t))
             ld.DisplayMember = EnumWrapper.prop.SpacedString
             ld.ValueMember = EnumWrapper.prop.EnumValue
 

@@ -81,10 +81,8 @@ Namespace NewStuff
         Public Shared Sub UpdateLookup(ByVal lst As IList, ByVal rel As LookUpEdit)
             Dim ld As EditorBuilder.ListData = New EditorBuilder.ListData()
             Dim wrappers As List(Of StringWrapper) = New List(Of StringWrapper)()
-            Dim sw As StringWrapper
             For Each item As Object In lst
-                sw = New StringWrapper(item)
-                wrappers.Add(sw)
+                wrappers.Add(New StringWrapper(item))
             Next
             ld.Lst = wrappers
             ld.DisplayMember = "StrValue"

@@ -74,12 +74,12 @@ Namespace Redesign.EditForm
          ' when the bound value is pushed in.
          Me.BuildLookups()
          _frm.BindingSource.DataSource = GetDataSource(_Oldobj)
-         Dim lb As CR.INameObject = TryCast(EditObject, CR.INameObject)
-         If lb IsNot Nothing Then
+         Dim nameObj As CR.INameObject = TryCast(EditObject, CR.INameObject)
+         If nameObj IsNot Nothing Then
             If _Oldobj IsNot Nothing Then
-               _frm.Frm.Text = "Edit " & lb.Name
+               _frm.Frm.Text = "Edit " & nameObj.Name
             Else
-               _frm.Frm.Text = "Add New  " & lb.Name
+               _frm.Frm.Text = "Add New  " & nameObj.Name
             End If
 
          End If

@@ -137,8 +137,7 @@ Namespace Redesign.Grid
                 If _tw.GetPD(col.FieldName).PropertyType Is GetType(String) Then
                     Dim checkcombo As CheckComboProperty = _tw.GetAttribute(col.FieldName, "CheckComboProperty")
                     If checkcombo IsNot Nothing Then
-                        Dim ptype = checkcombo.sType
-                        Return ptype
+                        Return checkcombo.sType
                     End If
                 End If
                 Return Nothing

@@ -35,7 +35,7 @@ Namespace Redesign.EditForm.Solo
          Dim lst = New ListData
          ' The New constraint on t creates the instance without reflection. It only supplies the
          ' name property and the query source.
-         Dim obj As INameObject = DirectCast(New t, INameObject)
+         Dim obj As INameObject = New t
          lst.Lst = listbuider.GetAllByOrderFromObj(obj)
          lst.DisplayMember = obj.NameProperty
          ' Left empty so lookups keep their ValueMember, while checked combos fall back to
