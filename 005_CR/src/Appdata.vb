@@ -1,6 +1,6 @@
 Public Class Appdata
 
-    Sub jjshfdsikhd()
+    Sub GetLocalAppDataFolder()
 
         Environment.GetFolderPath(System.Environment.SpecialFolder.LocalApplicationData)
 

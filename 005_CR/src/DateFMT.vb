@@ -10,7 +10,7 @@ Public Class DateFMT
     ''' <summary>
     ''' Held as Object but assigned to Date fields, so it is unboxed on each use.
     ''' </summary>
-    Public Shared DATENOTSET As Object = New Date(1900, 1, 1)
+    Public Shared DATENOTSET As Object = EMPTYDATE
 
 
     Public Shared ReadOnly Property UserDisplayDate() As String

@@ -138,7 +138,6 @@ Public Class PropertyHelper
 
         Dim listtype = _pdcol(sprop).PropertyType
         Dim itemtype = listtype.GetGenericArguments()(0)
-        Dim factory = listtype.GetGenericTypeDefinition()
 
         Return New PropertyHelper(itemtype)
     End Function

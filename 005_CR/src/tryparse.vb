@@ -2,7 +2,7 @@ Imports System.Globalization
 
 Public Class tryparse
 
-    Sub ststt(ByVal str As String)
+    Sub ParseLongDate(ByVal str As String)
         Dim dt As DateTime
         ' Exact pattern with day first and a 24-hour clock. On failure dt becomes
         ' DateTime.MinValue and no exception is thrown.

@@ -55,9 +55,7 @@ Namespace Delegates
         ''' </summary>
         Public ReadOnly Property Frm() As Form
             Get
-                Dim fm As Form = TryCast(_ifrm, Form)
-                If fm IsNot Nothing Then Return fm
-                Return Nothing
+                Return TryCast(_ifrm, Form)
             End Get
         End Property
 

@@ -43,9 +43,7 @@ Public Class CSVAttachmentCreator
 
             ' The stream stays open because the attachment reads it at send time. Disposing the
             ' attachment closes it.
-            Dim PreviousProducts As New System.Net.Mail.Attachment(csv, _FileName, "application/csv")
-
-            Return PreviousProducts
+            Return New System.Net.Mail.Attachment(csv, _FileName, "application/csv")
         Catch ex As Exception
             serr = _FileName + "  " + ex.Message
         End Try

@@ -268,9 +268,9 @@ Namespace Emails
                 ' default credential handling is left as is.
                 If value.UserName <> "" Then
 
-                    Dim support = New System.Net.NetworkCredential(value.UserName, value.Password)
+                    Dim credential = New System.Net.NetworkCredential(value.UserName, value.Password)
                     Me.UseDefaultCredentials = False
-                    Me.Credentials = support
+                    Me.Credentials = credential
 
                 End If
             End Sub

@@ -34,12 +34,7 @@ Public MustInherit Class ALog
 
         Public ReadOnly Property Frm() As Form
             Get
-                Dim f As Form = TryCast(_ifrm, Form)
-                If f IsNot Nothing Then
-                    Return f
-                Else
-                    Return Nothing
-                End If
+                Return TryCast(_ifrm, Form)
             End Get
 
         End Property
@@ -199,7 +194,6 @@ Public MustInherit Class ALog
         End If
 
         Directory.CreateDirectory(_logDirectory)
-        Dim b = Directory.Exists(_logDirectory)
 
         ' Must run before ConfigureNlog, so the file name layout has logName when NLog first
         ' writes.

@@ -20,12 +20,7 @@ Public Class OneParameterDelegate
 
     Public ReadOnly Property Frm() As Form
         Get
-            Dim f As Form = TryCast(_ifrm, Form)
-            If f IsNot Nothing Then
-                Return f
-            Else
-                Return Nothing
-            End If
+            Return TryCast(_ifrm, Form)
         End Get
     End Property
 

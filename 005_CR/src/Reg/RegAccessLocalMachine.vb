@@ -211,7 +211,7 @@ Namespace Reg
         ''' The value must match DateFMT.LongDate exactly under the invariant culture. Any other
         ''' text gives defaultval.
         ''' </summary>
-        Protected Function ReadLongDate(Optional ByVal defaultval As Date = #1/1/1900#, <Runtime.CompilerServices.CallerMemberName()> Optional ByVal KeyName As String = Nothing) As DateTime
+        Protected Function ReadLongDate(Optional ByVal defaultval As Date = DateNotSet, <Runtime.CompilerServices.CallerMemberName()> Optional ByVal KeyName As String = Nothing) As DateTime
             Dim sval As String = Read(KeyName, defaultval)
 
             If sval <> "" Then
@@ -226,7 +226,7 @@ Namespace Reg
             End If
         End Function
 
-        Protected Function ReadShortDate(Optional ByVal defaultval As Date = #1/1/1900#, <Runtime.CompilerServices.CallerMemberName()> Optional ByVal KeyName As String = Nothing) As DateTime
+        Protected Function ReadShortDate(Optional ByVal defaultval As Date = DateNotSet, <Runtime.CompilerServices.CallerMemberName()> Optional ByVal KeyName As String = Nothing) As DateTime
             Dim sval As String = Read(KeyName, defaultval)
             If sval <> "" Then
                 Dim res As DateTime

@@ -9,7 +9,7 @@ Public Class StringList
     Private syncList As IList
  
     Public Sub New()
-        syncList = ArrayList.Synchronized(CType(lst, IList))
+        syncList = ArrayList.Synchronized(lst)
 
     End Sub
     Public Sub Add(msg As String)
@@ -41,7 +41,7 @@ Public Class SafeList(Of t)
     Private lst As New List(Of t)
     Private syncList As IList
     Public Sub New()
-        syncList = ArrayList.Synchronized(CType(lst, IList))
+        syncList = ArrayList.Synchronized(lst)
 
     End Sub
     ''' <summary>

@@ -60,9 +60,6 @@ End Class
 Public Class StringQue
     Private exportQue As New Queue()
     Private syncExportQue As Queue = Queue.Synchronized(exportQue)
-    <System.Security.Permissions.HostProtection(System.Security.Permissions.SecurityAction.LinkDemand, Synchronization:=True)>
-    Public Shared Function Synchronized(queue As Queue) As Queue
-    End Function
     Public Sub AddMessage(msg As String)
         syncExportQue.Enqueue(msg)
 
@@ -104,9 +101,6 @@ End Class
 Public Class SyncIntQue
     Private exportQue As New Queue()
     Private syncExportQue As Queue = Queue.Synchronized(exportQue)
-    <System.Security.Permissions.HostProtection(System.Security.Permissions.SecurityAction.LinkDemand, Synchronization:=True)>
-    Public Shared Function Synchronized(queue As Queue) As Queue
-    End Function
     Public Sub AddInt(val As Integer)
         syncExportQue.Enqueue(val)
     End Sub
@@ -165,9 +159,6 @@ Public Class QueWithDelay
             _delayms = value
         End Set
     End Property
-    <System.Security.Permissions.HostProtection(System.Security.Permissions.SecurityAction.LinkDemand, Synchronization:=True)>
-    Public Shared Function Synchronized(queue As Queue) As Queue
-    End Function
     ''' <summary>
     ''' TimeAdded is not set here; the caller must stamp it before adding.
     ''' </summary>
@@ -208,7 +199,6 @@ Public Class QueWithDelay
         Dim lst As New List(Of ITimeable)
         SyncLock syncExportQue.SyncRoot
         While syncExportQue.Count > 0
-            Dim item As ITimeable = syncExportQue.Peek
             lst.Add(syncExportQue.Dequeue)
         End While
         End SyncLock

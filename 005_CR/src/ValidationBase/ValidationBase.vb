@@ -51,8 +51,7 @@ Namespace ValidationBase
         ''' </summary>
         Protected Function reflectValue(ByVal baseObj As ValidatingObject, ByVal sprop As String) As Object
             Dim pinfo = baseObj.GetType().GetProperty(sprop)
-            Dim val = pinfo.GetValue(baseObj, Nothing)
-            Return val
+            Return pinfo.GetValue(baseObj, Nothing)
         End Function
     End Class
 
