@@ -14,7 +14,7 @@ Public MustInherit Class ByteQueueWithSocket(Of t)
   Private _StartSending As Boolean
   Protected _queue As New SyncQueue(Of t)()
   Private _soc As TComm.AGarlaNo.ASocBase
-  Protected _LastSend As Date = #1/1/1900#
+  Protected _LastSend As Date = CR.DateFMT.EMPTYDATE
   Protected _stopAdding As Boolean
 
   Public MustOverride Function GetBytes(data As t) As ByteAppender

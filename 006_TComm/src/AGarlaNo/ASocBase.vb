@@ -14,7 +14,7 @@ Namespace AGarlaNo
     ''' </summary>
     Public MustInherit Class ASocBase
 
-        Private _Debugger As ALogBase
+        Private _Logger As ALogBase
         Protected _settings As ISockSettings
 
 #Region "Constructors and properties"
@@ -47,10 +47,10 @@ Namespace AGarlaNo
 
         Public Overridable Property Logger As ALogBase
             Get
-                Return _Debugger
+                Return _Logger
             End Get
             Set(value As ALogBase)
-                _Debugger = value
+                _Logger = value
 
             End Set
         End Property

@@ -233,10 +233,10 @@ Public MustInherit Class ComSocketBase
         ' LastReceive is returned whether or not the second receive got data. Anything it did
         ' receive is appended to LastReceive's buffer. A full buffer has nothing left to receive.
         If _settings.ReceiveBuffLen - LastReceive.ByteCount <= 0 Then Return LastReceive
-        Dim Cnt As New BaseInfoSoc(LastReceive.soc, New CR.Bytes.ByteAppender(_settings.ReceiveBuffLen - LastReceive.ByteCount))
+        Dim appendInfo As New BaseInfoSoc(LastReceive.soc, New CR.Bytes.ByteAppender(_settings.ReceiveBuffLen - LastReceive.ByteCount))
 
-        _appendHolder = Cnt
-        Dim bs As BaseInfoSoc = _TryRecAfterSend.RunAsyncAction(Cnt)
+        _appendHolder = appendInfo
+        Dim bs As BaseInfoSoc = _TryRecAfterSend.RunAsyncAction(appendInfo)
         _appendHolder = Nothing
         If bs IsNot Nothing Then
             LastReceive.ba.Append(bs.ba)
@@ -259,9 +259,9 @@ Public MustInherit Class ComSocketBase
                 ' With the read loop off, the reply is read here. A plain holder always waits; a
                 ' SendInfo waits only when ReplyRequired.
                 If Not ReadOnconnect Then
-                    Dim v As SendInfo = TryCast(bufinfo, SendInfo)
-                    If v IsNot Nothing Then
-                        If v.ReplyRequired Then
+                    Dim sentInfo As SendInfo = TryCast(bufinfo, SendInfo)
+                    If sentInfo IsNot Nothing Then
+                        If sentInfo.ReplyRequired Then
                             Return _TryRecAfterSend.RunAsyncAction(bufinfo)
                         End If
                     Else
@@ -304,7 +304,7 @@ Public MustInherit Class ComSocketBase
 
     Protected Function BeginRead(sb As BaseInfoSoc, Optional ac As AsyncCallback = Nothing) As Boolean
 
-        Dim y As New ErrInfo(TComm.Common.ActionResult.Sock_connect)
+        Dim ei As New ErrInfo(TComm.Common.ActionResult.Sock_connect)
         ' Each read gets a fresh buffer, so the next read does not overwrite a completed holder.
         sb.Createbuffer(_settings.ReceiveBuffLen)
         Try
@@ -317,8 +317,8 @@ Public MustInherit Class ComSocketBase
             sb.SetDebugstr()
             Return True
         Catch ex As Exception
-            y.ex = ex
-            UpdateStatus(y, sb)
+            ei.ex = ex
+            UpdateStatus(ei, sb)
             Return False
         End Try
     End Function
@@ -455,22 +455,22 @@ Public MustInherit Class ComSocketBase
         End Property
 
         Public Overrides Function GetBinfosock(basinfo As BaseInfoSoc) As BaseInfoSoc
-            Dim sden As SendInfo = TryCast(basinfo, SendInfo)
+            Dim si As SendInfo = TryCast(basinfo, SendInfo)
             ' A SendInfo supplies its own reply holder. Otherwise, apart from a second receive being
             ' appended, a fresh full-size buffer shares the sent holder's socket and log text.
             If basinfo Is _parent._appendHolder Then
                 Return basinfo
             End If
-            If sden IsNot Nothing Then
-                Return sden.GetReplyInfo(_parent)
+            If si IsNot Nothing Then
+                Return si.GetReplyInfo(_parent)
             End If
 
-            Dim Cnt As New BaseInfoSoc(basinfo.soc, Nothing)
-            Cnt.Createbuffer(_parent.settings.ReceiveBuffLen)
-            Cnt.CopySocandDebugToMe(basinfo)
+            Dim replyInfo As New BaseInfoSoc(basinfo.soc, Nothing)
+            replyInfo.Createbuffer(_parent.settings.ReceiveBuffLen)
+            replyInfo.CopySocandDebugToMe(basinfo)
 
 
-            Return Cnt
+            Return replyInfo
         End Function
         Protected Overrides Function RunStartAction(basinfo As BaseInfoSoc) As IAsyncResult
             Dim s As SendInfo = TryCast(basinfo, SendInfo)
@@ -479,7 +479,7 @@ Public MustInherit Class ComSocketBase
 
             If s IsNot Nothing Then
 
-                If (CType(s, SendInfo)._asc Is Nothing) Then
+                If s._asc Is Nothing Then
                     r = basinfo.soc.BeginReceive(basinfo.ba.Buff, 0, basinfo.ba.Buff.Length, SocketFlags.None, Nothing, Nothing)
                 Else
                     ' With a callback the IAsyncResult is not kept, so RunAsy returns Nothing and

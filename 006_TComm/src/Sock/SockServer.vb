@@ -203,9 +203,9 @@ Public Class SockServer
         Try
 
             Dim myip As Net.IPAddress = IPFunctions.FetchServerIP(Settings.IPAddress)
-            Dim _type = IPFunctions.GetaddressFamily(GetIPVersion)
-            LogInDebug("Trying bind on " & myip.ToString & " " & _type.ToString)
-            _ListenInfo.soc = New Net.Sockets.Socket(_type, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
+            Dim addrfamily = IPFunctions.GetaddressFamily(GetIPVersion)
+            LogInDebug("Trying bind on " & myip.ToString & " " & addrfamily.ToString)
+            _ListenInfo.soc = New Net.Sockets.Socket(addrfamily, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
             _ListenInfo.soc.Bind(New Net.IPEndPoint(myip, Settings.ListeningPort))
             ' Up to 100 pending connections can queue before they are accepted.
             _ListenInfo.soc.Listen(100)

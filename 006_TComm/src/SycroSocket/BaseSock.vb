@@ -63,7 +63,7 @@ Namespace SycroSocket
         LogInDebug("Socket connected to " + soc.RemoteEndPoint.ToString())
         Return True
       Catch ex As ArgumentNullException
-        LogInDebug("ArgumentNullException : " + CStr(ex.ToString()))
+        LogInDebug("ArgumentNullException : " + ex.ToString())
         OnConnectfail(ex, _sb)
       Catch ex As SocketException
         LogException("connect", ex)

@@ -111,8 +111,7 @@ Namespace AGarlaNo.Server
                     ' This completes the pending accept; no further connection is taken until
                     ' BeginAccept is posted again below.
                     Dim soc As Socket = socListen.EndAccept(ar)
-                    Dim sremoteip As String = ""
-                    sremoteip = IPFunctions.GetRemoteEndpointString(soc)
+                    Dim sremoteip As String = IPFunctions.GetRemoteEndpointString(soc)
                     LogMe("End Accept " & sremoteip)
 
                     If ConnectionRequestOK(soc, sremoteip) Then
@@ -221,7 +220,7 @@ Namespace AGarlaNo.Server
                     End If
                     _soc = soc
                 End Sub
-                ''' <param name="how">Use Socketshow.Both for server shutdown</param>
+                ''' <param name="how">Use SocketShutdown.Both for server shutdown</param>
                 Public Sub Shutdown(how As SocketShutdown)
                     ' Skipping sockets that are not connected avoids the SocketException that
                     ' Shutdown raises on them.
@@ -414,19 +413,19 @@ Namespace AGarlaNo.Server
             Public Overrides Sub AddUpdateSocket(soc As Socket)
 
                 Dim apd As IPFunctions.AddressPort = IPFunctions.GetRemoteAddressPort(soc)
-                Dim diporssocket As Generic.Dictionary(Of Integer, ADictBase.ASocHolder)
+                Dim portHolders As Generic.Dictionary(Of Integer, ADictBase.ASocHolder)
                 SyncLock _dict
                     If _dict.ContainsKey(apd.Address) Then
-                        diporssocket = _dict(apd.Address)
+                        portHolders = _dict(apd.Address)
                     Else
-                        diporssocket = New Generic.Dictionary(Of Integer, ADictBase.ASocHolder)
-                        _dict.Add(apd.Address, diporssocket)
+                        portHolders = New Generic.Dictionary(Of Integer, ADictBase.ASocHolder)
+                        _dict.Add(apd.Address, portHolders)
                     End If
                     ' The same address and port reuse the holder, as in ASocketDict.
-                    If diporssocket.ContainsKey(apd.Prt) Then
-                        diporssocket(apd.Prt).UpdateSoc(soc)
+                    If portHolders.ContainsKey(apd.Prt) Then
+                        portHolders(apd.Prt).UpdateSoc(soc)
                     Else
-                        diporssocket.Add(apd.Prt, _parent.GetNewSocHolder(soc))
+                        portHolders.Add(apd.Prt, _parent.GetNewSocHolder(soc))
                     End If
                 End SyncLock
 
@@ -438,8 +437,8 @@ Namespace AGarlaNo.Server
             Public Overrides Sub Disconnectall()
 
                 SyncLock _dict
-                    For Each diporssocket As Generic.Dictionary(Of Integer, ASocHolder) In _dict.Values
-                        For Each ash As ASocHolder In diporssocket.Values
+                    For Each portHolders As Generic.Dictionary(Of Integer, ASocHolder) In _dict.Values
+                        For Each ash As ASocHolder In portHolders.Values
                             If ash.Connected Then
                                 ash.Shutdown(SocketShutdown.Both)
                             End If

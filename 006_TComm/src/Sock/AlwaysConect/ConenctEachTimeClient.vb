@@ -16,7 +16,7 @@ Public Class ConenctEachTimeClient
     ''' <summary>
     ''' The 1900-1-1 value marks that no failure is pending.
     ''' </summary>
-    Dim _lastFailAttempt As Date = #1900-1-1#
+    Dim _lastFailAttempt As Date = CR.DateFMT.EMPTYDATE
 
     Public Sub New(settings As TordeLix.Sock.IClientSettings)
         _settings = settings
@@ -27,7 +27,7 @@ Public Class ConenctEachTimeClient
         _connection_point = New Net.IPEndPoint(Net.IPAddress.Parse(_settings.IPAddress), _settings.RemotePort)
     End Sub
     Private Function ShouldTrysend() As Boolean
-        If _lastFailAttempt = #1900-1-1# Then
+        If _lastFailAttempt = CR.DateFMT.EMPTYDATE Then
             Return True
         End If
         ' Example: with RetryConnectwaitSecs 10 and a failure at 12:00:00, calls before 12:00:10
@@ -50,7 +50,6 @@ Public Class ConenctEachTimeClient
             ' instead of returning False.
             Init()
         End If
-        Dim timeout = Now
 
         Try
             Using s As New Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
@@ -72,7 +71,7 @@ Public Class ConenctEachTimeClient
                     ' disposed.
                     s.Shutdown(Net.Sockets.SocketShutdown.Both)
                     ' A successful send clears the retry wait.
-                    _lastFailAttempt = #1900-1-1#
+                    _lastFailAttempt = CR.DateFMT.EMPTYDATE
 
                     Return True
                 Else
