@@ -10,7 +10,7 @@ Public Class PDWrap
     ''' Forwards every member to the wrapped descriptor. It is built with no attributes and its
     ''' OnValueChanged does nothing, so value-changed handlers are not raised through it.
     ''' </summary>
-    Private Class pda
+    Private Class ForwardingPropertyDescriptor
         Inherits PropertyDescriptor
 
         Private _pd As PropertyDescriptor
@@ -220,9 +220,9 @@ Public Class PDWrapList
     ''' </summary>
     Public Overrides Function UpdateParentPropertyAddToList(parentobject As SqlObject, tdw As TypewithMembers, curobj As SqlObject, lst As IList) As SqlObject
         If JC Is Nothing Then ' !!! will not work if parent can be one of a subtype of the object in the datatype
-            Dim avar As PDWrap = FindParentProperty(parentobject.GetTypeLookup, tdw)
-            If Not (avar Is Nothing) Then
-                avar.PD.SetValue(curobj, parentobject)
+            Dim parentProp As PDWrap = FindParentProperty(parentobject.GetTypeLookup, tdw)
+            If Not (parentProp Is Nothing) Then
+                parentProp.PD.SetValue(curobj, parentobject)
             End If
         End If
         If Not (lst Is Nothing) Then

@@ -43,7 +43,7 @@ Public MustInherit Class SqlDirectObject
     ''' With no row, a missing or Nothing entry yields defaultval (1 Jan 1900 unless given). A
     ''' stored value goes through CDate.
     ''' </summary>
-    Protected Function GetdateValue(Optional defaultval As Date = #1/1/1900#, <CallerMemberName()> Optional sprop As String = "") As Date
+    Protected Function GetdateValue(Optional defaultval As Date = CR.DateFMT.EMPTYDATE, <CallerMemberName()> Optional sprop As String = "") As Date
         If dr Is Nothing Then
             setdictionary(sprop, Me)
             If _dictobj.ContainsKey(sprop) Then
@@ -164,7 +164,7 @@ Public MustInherit Class SqlDirectObject
                 If prop.PropertyType Is GetType(String) Then
                     Return ""
                 ElseIf prop.PropertyType Is GetType(Date) Then
-                    Return #1/1/1900#
+                    Return CR.DateFMT.EMPTYDATE
 
                 ElseIf prop.PropertyType Is GetType(Byte()) Then
                     Dim aobj As Byte() = New Byte() {}

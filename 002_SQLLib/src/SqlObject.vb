@@ -73,7 +73,7 @@ Public MustInherit Class SqlObject
         Dim vr As New List(Of ValidationResult)
         ' This overload leaves validateAllProperties False, so among property attributes only
         ' Required is checked.
-        Dim b = Validator.TryValidateObject(Me, validationContext, vr)
+        Validator.TryValidateObject(Me, validationContext, vr)
         Return vr
     End Function
 
@@ -122,8 +122,7 @@ Public MustInherit Class SqlObject
     End Property
 
     Public Overridable Function DBCloneMe() As SqlObject
-        Dim tobj = TWMHolder.Inst.DBCloneobject(Me)
-        Return tobj
+        Return TWMHolder.Inst.DBCloneobject(Me)
     End Function
 
     Public Overridable Sub DBCopymeToTarget(TargetObj As SqlObject)
@@ -828,7 +827,7 @@ Public MustInherit Class SqlObject
                 End If
             End Sub
 
-            Friend Function GetActualColDateVal(dr As DataRow, Optional defaultval As DateTime = #1/1/1900#) As DateTime
+            Friend Function GetActualColDateVal(dr As DataRow, Optional defaultval As DateTime = DateFMT.EMPTYDATE) As DateTime
                 If dr.Table.Columns(GetColname) IsNot Nothing Then
                     Dim val As Object = dr(GetColname)
                     If val IsNot DBNull.Value Then
@@ -901,7 +900,7 @@ Public MustInherit Class SqlObject
                     If ptype Is GetType(String) Then
                         Return ""
                     ElseIf ptype Is GetType(DateTime) Then
-                        Return #1/1/1900#
+                        Return DateFMT.EMPTYDATE
                     ElseIf ptype Is GetType(Byte()) Then
                         Return Nothing
                     Else
@@ -982,8 +981,8 @@ Public MustInherit Class SqlObject
                 ElseIf val.GetType.IsEnum Then
                     val = CInt(val)
                 Else
-                    If val.GetType Is GetType(DateTime) AndAlso val < #1/1/1753# Then
-                        val = #1/1/1900#
+                    If val.GetType Is GetType(DateTime) AndAlso val < DateFMT.FIRSTSQLDATE Then
+                        val = DateFMT.EMPTYDATE
                     End If
                     Dim sobj As SqlObject = TryCast(val, SqlObject)
                     If sobj IsNot Nothing Then val = sobj.PrimaryKey
@@ -1522,7 +1521,7 @@ Public MustInherit Class SqlObject
                     End Get
                 End Property
 
-                Public Function GetActualColDateVal(dr As DataRow, sprop As String, Optional defaultval As DateTime = #1/1/1900#) As Object
+                Public Function GetActualColDateVal(dr As DataRow, sprop As String, Optional defaultval As DateTime = DateFMT.EMPTYDATE) As Object
                     Return PerformAction(Function() LocalDict(sprop).GetActualColDateVal(dr, defaultval), Actions.AllOthers)
                 End Function
 
@@ -1957,8 +1956,7 @@ Public MustInherit Class SqlObject
 
             Public ReadOnly Property orderbyClause As String
                 Get
-                    Dim sclause As String = sqlobj._Jinfo.sAlias & "." & prop & " " & orderType
-                    Return sclause
+                    Return sqlobj._Jinfo.sAlias & "." & prop & " " & orderType
                 End Get
             End Property
         End Class

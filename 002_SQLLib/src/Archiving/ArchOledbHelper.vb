@@ -37,22 +37,22 @@ Namespace Archiving
         Private _lstCD As New List(Of CR.Connections.IConnectionData)
         Public Sub DropTable(ByVal stableName As String, ByVal index As Connections)
             Dim scon As String = GetOledbConStr(index)
-            Dim sadar5 As New OleDbCommand
+            Dim cmd As New OleDbCommand
 
-            Using sadar As New OleDbConnection
-                sadar.ConnectionString = GetOledbConStr(index)
+            Using con As New OleDbConnection
+                con.ConnectionString = GetOledbConStr(index)
 
-                sadar5.Connection = sadar
+                cmd.Connection = con
 
                 ' If the connection does not open, nothing is dropped and no error is raised.
-                If OpenOledbConnection(sadar) Then
+                If OpenOledbConnection(con) Then
                     ' Doubling "]" keeps the name from closing the bracketed identifier. Failures
                     ' are logged, not thrown.
-                    sadar5.CommandText = " DROP TABLE [dbo].[" & Replace(stableName, "]", "]]") & "]"
+                    cmd.CommandText = " DROP TABLE [dbo].[" & Replace(stableName, "]", "]]") & "]"
                     Try
 
 
-                        sadar5.ExecuteNonQuery()
+                        cmd.ExecuteNonQuery()
                     Catch ex As Exception
                         LogException("DropTable", ex)
                     End Try
@@ -97,29 +97,29 @@ Namespace Archiving
         End Function
 
         Public Function TableExists(ByVal tableName As String, ByVal index As Connections) As Boolean
-            Dim sadar5 As New OleDbCommand
+            Dim cmd As New OleDbCommand
 
-            Using sadar As New OleDbConnection
-                sadar.ConnectionString = GetOledbConStr(index)
+            Using con As New OleDbConnection
+                con.ConnectionString = GetOledbConStr(index)
                 Try
 
 
-                    If OpenOledbConnection(sadar) Then
+                    If OpenOledbConnection(con) Then
 
-                        sadar5.Connection = sadar
-                        sadar5.CommandText = "SELECT TABLE_NAME"
+                        cmd.Connection = con
+                        cmd.CommandText = "SELECT TABLE_NAME"
 
-                        sadar5.CommandText &= " FROM INFORMATION_SCHEMA.TABLES"
+                        cmd.CommandText &= " FROM INFORMATION_SCHEMA.TABLES"
 
                         ' "?" is positional. OLE DB binds parameters by order, not by name.
-                        sadar5.CommandText &= " WHERE(TABLE_TYPE = 'BASE TABLE')" & _
+                        cmd.CommandText &= " WHERE(TABLE_TYPE = 'BASE TABLE')" & _
                                           " AND (TABLE_NAME = ?)"
 
-                        sadar5.CommandText &= " ORDER BY TABLE_NAME ASC"
+                        cmd.CommandText &= " ORDER BY TABLE_NAME ASC"
                         ' A Nothing table name is sent as "".
-                        sadar5.Parameters.AddWithValue("@TableName", If(tableName, ""))
+                        cmd.Parameters.AddWithValue("@TableName", If(tableName, ""))
 
-                        Dim tdr As OleDbDataReader = sadar5.ExecuteReader(Data.CommandBehavior.KeyInfo)
+                        Dim tdr As OleDbDataReader = cmd.ExecuteReader(Data.CommandBehavior.KeyInfo)
                         ' True only when a row is found. Every other path that leaves the Using
                         ' block ends without Return, so the result is False.
                         If tdr.Read Then Return True
@@ -138,30 +138,30 @@ Namespace Archiving
 
             Dim res As New List(Of String)
 
-            Dim sadar5 As New OleDbCommand
-            Dim sadar As New OleDbConnection
-            Using sadar
-                sadar.ConnectionString = GetOledbConStr(index)
+            Dim cmd As New OleDbCommand
+            Dim con As New OleDbConnection
+            Using con
+                con.ConnectionString = GetOledbConStr(index)
 
                 Try
 
 
-                    If OpenOledbConnection(sadar) Then
+                    If OpenOledbConnection(con) Then
 
-                        sadar5.Connection = sadar
-                        sadar5.CommandText = "SELECT TABLE_NAME"
+                        cmd.Connection = con
+                        cmd.CommandText = "SELECT TABLE_NAME"
 
-                        sadar5.CommandText &= " FROM INFORMATION_SCHEMA.TABLES"
+                        cmd.CommandText &= " FROM INFORMATION_SCHEMA.TABLES"
 
-                        sadar5.CommandText &= " WHERE(TABLE_TYPE = 'BASE TABLE')" & _
+                        cmd.CommandText &= " WHERE(TABLE_TYPE = 'BASE TABLE')" & _
                                           " AND (TABLE_NAME LIKE ?)"
 
-                        sadar5.CommandText &= " ORDER BY TABLE_NAME ASC"
+                        cmd.CommandText &= " ORDER BY TABLE_NAME ASC"
                         ' Prefix match, so "Orders" also matches "Orders_2". Any "_" or "%" in
                         ' startName also acts as a wildcard.
-                        sadar5.Parameters.AddWithValue("@StartName", startName & "%")
+                        cmd.Parameters.AddWithValue("@StartName", startName & "%")
 
-                        Dim tdr As OleDbDataReader = sadar5.ExecuteReader(Data.CommandBehavior.KeyInfo)
+                        Dim tdr As OleDbDataReader = cmd.ExecuteReader(Data.CommandBehavior.KeyInfo)
                         While tdr.Read
                             res.Add(tdr(0))
                         End While
@@ -220,17 +220,17 @@ Namespace Archiving
         End Class
 
         Public Function DoesColumnexist(ByVal tableName As String, ByVal colname As String, ByVal conindex As Connections) As Boolean
-            Dim sadar5 As New OleDbCommand
+            Dim cmd As New OleDbCommand
 
-            Using sadar As New OleDbConnection
-                sadar.ConnectionString = GetOledbConStr(conindex)
+            Using con As New OleDbConnection
+                con.ConnectionString = GetOledbConStr(conindex)
                 Try
 
 
-                    If OpenOledbConnection(sadar) Then
+                    If OpenOledbConnection(con) Then
                         ' Loads the column list of the whole catalog, then filters it in memory.
                         ' Quotes are doubled for DataTable filter syntax.
-                        Dim dt As DataTable = sadar.GetSchema("COLUMNS")
+                        Dim dt As DataTable = con.GetSchema("COLUMNS")
                         ' The filter ignores the schema, so a table of the same name in any schema
                         ' matches.
                         Dim filter As String = "TABLE_NAME='" & Replace(tableName, "'", "''") & "' AND COLUMN_NAME='" & Replace(colname, "'", "''") & "'"
@@ -251,23 +251,23 @@ Namespace Archiving
         End Function
 
         Public Function GetDataSchema(ByVal tableName As String, ByVal conindex As Connections) As DataTable
-            Dim sadar5 As New OleDbCommand
+            Dim cmd As New OleDbCommand
 
 
             Dim tbl As DataTable = Nothing
-            Using sadar As New OleDbConnection
-                sadar.ConnectionString = GetOledbConStr(conindex)
+            Using con As New OleDbConnection
+                con.ConnectionString = GetOledbConStr(conindex)
                 Try
 
 
-                    If OpenOledbConnection(sadar) Then
+                    If OpenOledbConnection(con) Then
 
-                        sadar5.Connection = sadar
+                        cmd.Connection = con
 
 
-                        sadar5.CommandText = "SELECT * FROM [dbo].[" & Replace(tableName, "]", "]]") & "]"
+                        cmd.CommandText = "SELECT * FROM [dbo].[" & Replace(tableName, "]", "]]") & "]"
 
-                        Dim tdr As OleDbDataReader = sadar5.ExecuteReader(Data.CommandBehavior.KeyInfo)
+                        Dim tdr As OleDbDataReader = cmd.ExecuteReader(Data.CommandBehavior.KeyInfo)
                         ' Only the schema is used; no rows are read. KeyInfo adds key column
                         ' details to it.
                         tbl = tdr.GetSchemaTable
@@ -324,15 +324,15 @@ Namespace Archiving
         ''' every path.
         ''' </summary>
         Public Function checkcols(ByVal conindex As Connections, ByVal _lstTableCols As List(Of tablcols)) As Boolean
-            Dim sadar5 As New OleDbCommand
-            Using sadar As New OleDbConnection
-                sadar.ConnectionString = GetOledbConStr(conindex)
+            Dim cmd As New OleDbCommand
+            Using con As New OleDbConnection
+                con.ConnectionString = GetOledbConStr(conindex)
                 Try
 
 
                     ' If the connection fails, the flags keep whatever values they had.
-                    If OpenOledbConnection(sadar) Then
-                        Dim dt As DataTable = sadar.GetSchema("COLUMNS")
+                    If OpenOledbConnection(con) Then
+                        Dim dt As DataTable = con.GetSchema("COLUMNS")
                         Dim filter As String
                         For Each k In _lstTableCols
                             For Each t In k.Columns

@@ -135,7 +135,7 @@ Namespace Archiving
                 ' The key name is set only when the SQL object is the archive type c. The main
                 ' table supplies an empty name.
                 If r2 IsNot Nothing Then
-                    CType(r2, ITableNameSetter).SetPrimaryKeyName(PrimaryKeName)
+                    r2.SetPrimaryKeyName(PrimaryKeName)
                 End If
 
                 Return _serv.GetListFromQuery(res)
@@ -227,7 +227,7 @@ Namespace Archiving
                         sqldata.SQLObject.SetTableName(data.TableName)
                         Dim r2 As c = TryCast(sqldata.SQLObject, c)
                         If r2 IsNot Nothing Then
-                            CType(r2, ITableNameSetter).SetPrimaryKeyName(data.PrimaryKeName)
+                            r2.SetPrimaryKeyName(data.PrimaryKeName)
                         End If
                         For Each k As g In data.GetListFromQuery(Of g)(sqldata)
                             lst.Add(k)

@@ -381,7 +381,7 @@ Public MustInherit Class ArchiverBase(Of t As {SqlObject, New}, c As {SqlObject,
             sqldata.SQLObject.SetTableName(TableName)
             Dim casted As c = TryCast(sqldata.SQLObject, c)
             If casted IsNot Nothing Then
-                DirectCast(casted, ITableNameSetter).SetPrimaryKeyName(PrimaryKeName)
+                casted.SetPrimaryKeyName(PrimaryKeName)
 
             End If
 
@@ -457,7 +457,7 @@ Public MustInherit Class ArchiverBase(Of t As {SqlObject, New}, c As {SqlObject,
         Public Sub SetArchTableName(cvalstart As c, startletters As String)
             ' The name is the prefix, an underscore and the record's date without its time, as
             ' yyyy_MM_dd.
-            Me.ArchTableName = startletters & "_" & Format(cvalstart.ArchDateTime.Date, "yyyy_MM_dd")
+            Me.ArchTableName = startletters & "_" & Format(cvalstart.ArchDateTime.Date, ArchiverBase(Of t, c).DateFMT)
         End Sub
         Public Sub setEnddate(cvalend As c)
             Me.EndDate = cvalend.ArchDateTime
@@ -476,7 +476,7 @@ Public MustInherit Class ArchiverBase(Of t As {SqlObject, New}, c As {SqlObject,
             Dim sdDate As Date = CR.DateFMT.DATENOTSET
             ' Exact parse with the invariant culture, so any text after the date fails. This
             ' format must match the one used in SetArchTableName and DateFMT.
-            Return Date.TryParseExact(tableName, "yyyy_MM_dd", System.Globalization.CultureInfo.InvariantCulture, DateTimeStyles.None, sdDate)
+            Return Date.TryParseExact(tableName, ArchiverBase(Of t, c).DateFMT, System.Globalization.CultureInfo.InvariantCulture, DateTimeStyles.None, sdDate)
 
         End Function
         Public Sub SetStartLetters(startletters As String)

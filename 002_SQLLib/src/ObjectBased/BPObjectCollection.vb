@@ -6,19 +6,19 @@ Namespace ObjectBased
 Partial Public Class Bpobject
 
     ''' <summary>
-    ''' A collection property holding the children that reference this object. _ddd maps parent key
+    ''' A collection property holding the children that reference this object. _childrenByParentKey maps parent key
     ''' to child key to child, so each child is added once per parent however many rows repeat it.
     ''' </summary>
     Public Class DictProp
         Inherits ParentProp
-        Protected _ddd As Dictionary(Of Object, System.Collections.IDictionary)
+        Protected _childrenByParentKey As Dictionary(Of Object, System.Collections.IDictionary)
         Sub New(prop As String)
             MyBase.New(prop)
-            _ddd = New Dictionary(Of Object, System.Collections.IDictionary)
+            _childrenByParentKey = New Dictionary(Of Object, System.Collections.IDictionary)
         End Sub
         Sub New(prop As String, sourcecol As String, targetecol As String)
             MyBase.New(prop, sourcecol, targetecol)
-            _ddd = New Dictionary(Of Object, System.Collections.IDictionary)
+            _childrenByParentKey = New Dictionary(Of Object, System.Collections.IDictionary)
         End Sub
         Protected _LinkedparentProp As ParentProp
 
@@ -147,16 +147,16 @@ Partial Public Class Bpobject
             PropObjectPK = bph.PrimaryKey.GetPropertyvalue(Drow, Nothing)
 
             If PropObjectPK IsNot Nothing Then
-                If _ddd.ContainsKey(ParentObjectPK) Then
+                If _childrenByParentKey.ContainsKey(ParentObjectPK) Then
 
-                    If _ddd(ParentObjectPK).Contains(PropObjectPK) Then
+                    If _childrenByParentKey(ParentObjectPK).Contains(PropObjectPK) Then
 
-                        PropObject = _ddd(ParentObjectPK)(PropObjectPK)
+                        PropObject = _childrenByParentKey(ParentObjectPK)(PropObjectPK)
 
                     Else
 
                         PropObject = Createdbpparent.GetnewPropObject(_prop, PD.PropertyType)
-                        _ddd(ParentObjectPK).Add(PropObjectPK, PropObject)
+                        _childrenByParentKey(ParentObjectPK).Add(PropObjectPK, PropObject)
                         AddNewPropObjectDictOrList(PropObject, Createdbpparent)
                         SetOtherStuff(Drow, Createdbpparent, bph, PropObject)
 
@@ -167,8 +167,8 @@ Partial Public Class Bpobject
                     PropObject = Createdbpparent.GetnewPropObject(_prop, PD.PropertyType)
 
                     Dim dict As System.Collections.IDictionary = GetNewDict()
-                    _ddd.Add(ParentObjectPK, dict)
-                    _ddd(ParentObjectPK).Add(PropObjectPK, PropObject)
+                    _childrenByParentKey.Add(ParentObjectPK, dict)
+                    _childrenByParentKey(ParentObjectPK).Add(PropObjectPK, PropObject)
                     SetNewPropertyDictOrList(PropObject, Createdbpparent, dict, PropObjectPK)
 
                     SetOtherStuff(Drow, Createdbpparent, bph, PropObject)

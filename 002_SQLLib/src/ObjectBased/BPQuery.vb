@@ -19,7 +19,7 @@ Partial Public Class Bpobject
 
             ' Makes sure the holder has a parent object, which its props need to resolve key and
             ' column names.
-            Dim parenrobj As Bpobject = bph.GetaParentObject
+            bph.GetaParentObject()
 
             _wher = New Whers(Me)
             _Joins = New Joins(Me)
@@ -233,7 +233,7 @@ Partial Public Class Bpobject
 
                 For Each join As BPJoin In _Joins.lst
 
-                    join.AddObjects(dr, CType(tobj, Bpobject))
+                    join.AddObjects(dr, tobj)
 
 
                 Next
@@ -524,7 +524,7 @@ Partial Public Class Bpobject
                 Me.parentJoin = parent
             End Sub
 
-            Friend lst As New List(Of WhereBB)
+            Friend lst As New List(Of WhereBase)
             '--------------------------------------------------------------------------------------------------------------------------------
 
             Friend Enum WhereOperator
@@ -540,7 +540,7 @@ Partial Public Class Bpobject
 
             End Enum
             Friend Class Whereholder
-                Inherits WhereBB
+                Inherits WhereBase
 
                 Friend wopertor As WhereOperator
 
@@ -562,7 +562,7 @@ Partial Public Class Bpobject
 
             End Class
 
-            Friend Sub Add(wh As Whers.WhereBB)
+            Friend Sub Add(wh As Whers.WhereBase)
 
                 lst.Add(wh)
 
@@ -594,7 +594,7 @@ Partial Public Class Bpobject
             End Sub
 
             Friend Class WhereIn
-                Inherits Whers.WhereBB
+                Inherits Whers.WhereBase
                 Friend isnotIn As Boolean
 
                 Public Sub New(parent As Whers, bp As BuilderProp, wherobj As IList, Optional isor As Boolean = False, Optional isnotIn As Boolean = False)
@@ -622,7 +622,7 @@ Partial Public Class Bpobject
             End Class
 
 
-            Friend Class WhereBB
+            Friend Class WhereBase
                 Friend index As Integer
                 Friend parent As Whers
                 Friend bp As BuilderProp

@@ -188,7 +188,7 @@ Public MustInherit Class Bpobject
             Return 0
         End If
         If PropType Is GetType(Date) Then
-            Return New Date(1900, 1, 1)
+            Return DateFMT.EMPTYDATE
         End If
 
         If PropType Is GetType(Byte()) Then
@@ -1112,7 +1112,7 @@ nexti:
 
             If obj.GetType.IsEnum Then
 
-                Return CType(Convert.ToInt16(obj), Int16)
+                Return Convert.ToInt16(obj)
 
             End If
 
@@ -1301,7 +1301,7 @@ nexti:
 
 
         End Sub
-        Friend Sub AddWhereParameter(cmd As SqlCommand, whbb As BPQuery.Whers.WhereBB)
+        Friend Sub AddWhereParameter(cmd As SqlCommand, whbb As BPQuery.Whers.WhereBase)
 
             If TypeOf whbb Is BPQuery.Whers.WhereIn Then
 
@@ -1464,8 +1464,7 @@ nexti:
 
         Public ReadOnly Property Index As Integer
             Get
-                Dim ind As Integer = _index
-                Return ind
+                Return _index
             End Get
         End Property
         ''' <summary>
@@ -1541,14 +1540,10 @@ nexti:
         End Sub
         Public Overrides Function GetParentObjectPK(bpo As Bpobject) As Object
 
-            Dim obpk As Object
-
             Dim obj As Object = PD.GetValue(bpo)
             If obj IsNot Nothing Then
 
-                obpk = ConvertObjectDBVal(obj)
-
-                Return obpk
+                Return ConvertObjectDBVal(obj)
 
             End If
 
@@ -1907,9 +1902,9 @@ nexti:
         End Class
         Protected Sub UpdateUpdateIndexes(ByRef index As Integer)
 
-            For Each parv In _updatelst
+            For Each uph In _updatelst
 
-                index += 1 : parv.Index = index
+                index += 1 : uph.Index = index
 
             Next
 

@@ -49,30 +49,30 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
         ' The table name is bracketed and the column name is placed as given. A uniqueidentifier
         ' column is always NOT NULL, whatever Allownull says. For example, a VarChar of size 50
         ' named Code gives "ALTER TABLE [dbo].[T] ADD Code varchar( 50)  NULL".
-        Dim sno As String = "ALTER TABLE [dbo].[" & cb.Parent.TableName & "] ADD " & cb.ColumnName
+        Dim sql As String = "ALTER TABLE [dbo].[" & cb.Parent.TableName & "] ADD " & cb.ColumnName
         If (cb.isuniqueid = True) Then
-            sno &= " uniqueidentifier"
-            sno &= " NOT NULL"
+            sql &= " uniqueidentifier"
+            sql &= " NOT NULL"
         Else
             If (cb.ColumnType = SqlDbType.VarChar) Then
-                sno &= " varchar( " & cb.Size & ") "
+                sql &= " varchar( " & cb.Size & ") "
             ElseIf (cb.ColumnType = SqlDbType.Binary) Then
-                sno &= " Binary( " & cb.Size & ") "
+                sql &= " Binary( " & cb.Size & ") "
             ElseIf cb.ColumnType = SqlDbType.NVarChar OrElse cb.ColumnType = SqlDbType.Char OrElse cb.ColumnType = SqlDbType.NChar OrElse cb.ColumnType = SqlDbType.VarBinary Then
-                sno &= " " & cb.ColumnType.ToString & "( " & cb.Size & ") "
+                sql &= " " & cb.ColumnType.ToString & "( " & cb.Size & ") "
             Else
                 ' Other types use the SqlDbType enum name as the SQL type name, e.g. SqlDbType.Int
                 ' gives " Int ".
-                sno &= " " & cb.ColumnType.ToString & " "
+                sql &= " " & cb.ColumnType.ToString & " "
             End If
             If (cb.Allownull = True) Then
-                sno &= " NULL"
+                sql &= " NULL"
             Else
-                sno &= " NOT NULL"
+                sql &= " NOT NULL"
             End If
         End If
 
-        Dim ok As Boolean = PerformsqlNonquery(sno)
+        Dim ok As Boolean = PerformsqlNonquery(sql)
         If (ok) Then
             ' The default constraint is only attempted after the column was added. If it fails,
             ' the column stays in place but the call still returns False with "default value not
@@ -80,9 +80,9 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
             If Not cb.defaultval Is Nothing Then
                 ' The constraint is named DF_<table>_<column>, e.g. DF_Orders_Status for column
                 ' Status on table Orders.
-                sno = " ALTER TABLE [dbo].[" & cb.Parent.TableName & "] ADD  CONSTRAINT [DF_" & cb.Parent.TableName & "_" & cb.ColumnName & "]"
-                sno &= "DEFAULT ((" & cb.defaultval.ToString & ")) FOR [" & cb.ColumnName & "]"
-                ok = PerformsqlNonquery(sno)
+                sql = " ALTER TABLE [dbo].[" & cb.Parent.TableName & "] ADD  CONSTRAINT [DF_" & cb.Parent.TableName & "_" & cb.ColumnName & "]"
+                sql &= "DEFAULT ((" & cb.defaultval.ToString & ")) FOR [" & cb.ColumnName & "]"
+                ok = PerformsqlNonquery(sql)
                 If (ok = False) Then
                     serr = "default value not set"
                 End If
@@ -104,13 +104,13 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
         ' This only builds the query text and does not run it. Quotes are doubled so a name like
         ' O'Brien stays inside the literal. Matching is on table and column name only, not on
         ' schema.
-        Dim sno As String = "Select COUNT(*)" _
+        Dim sql As String = "Select COUNT(*)" _
              & " From [INFORMATION_SCHEMA].[COLUMNS]" _
              & " Where TABLE_NAME = '" & Replace(tablename, "'", "''") & "'" _
              & " AND COLUMN_NAME = '" & Replace(column, "'", "''") & "'"
 
 
-        Return sno
+        Return sql
     End Function
 
     ''' <summary>
@@ -176,9 +176,9 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
     End Function
 
     Private Function GetDataTableHandlerror(con As SqlConnection, sqldata As SqlObject.JoinInfo) As DataTable
-        Dim ccc As SqlCommand = GetCommandHandleError(con, sqldata)
-        If (ccc Is Nothing = False) Then
-            Return GetdtfromCommandHandleerr(ccc, sqldata)
+        Dim cmd As SqlCommand = GetCommandHandleError(con, sqldata)
+        If (cmd Is Nothing = False) Then
+            Return GetdtfromCommandHandleerr(cmd, sqldata)
         Else
             Return Nothing
 
@@ -190,10 +190,10 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
     ''' </summary>
     Protected Overridable Function GetDataTableWithErr(sqldata As SqlObject.JoinInfo) As DataTable
         Using con As New SqlConnection
-            Dim cccc As SqlCommand = GetCommandwitherr(con, sqldata)
-            If (cccc Is Nothing = False) Then
-                Dim asq As String = CommandExtensions.GetsqlRaw(cccc)
-                Dim da As SqlDataAdapter = New SqlDataAdapter(cccc)
+            Dim cmd As SqlCommand = GetCommandwitherr(con, sqldata)
+            If (cmd Is Nothing = False) Then
+                CommandExtensions.GetsqlRaw(cmd)
+                Dim da As SqlDataAdapter = New SqlDataAdapter(cmd)
                 Dim dt As DataTable = New DataTable
 
                 da.Fill(dt)
@@ -618,7 +618,7 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
             sc = AddtoCommandtext(sc, obj)
             If (GetConnectionOpen(con, obj.SqlData()) = True) Then
                 sc.Connection = con
-                Dim sql As String = CommandExtensions.GetsqlRaw(sc)
+                CommandExtensions.GetsqlRaw(sc)
                 If (obj.PrimaryKey = 0) Then
                     obj.PrimaryKey = sc.ExecuteScalar
                 Else
@@ -780,11 +780,11 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
     ''' </summary>
     Private Function PerformActionHandlErr(con As SqlConnection, sqldata As SqlObject.JoinInfo) As Boolean
 
-        Dim ccc As SqlCommand = GetCommandHandleError(con, sqldata)
-        If (ccc Is Nothing = False) Then
+        Dim cmd As SqlCommand = GetCommandHandleError(con, sqldata)
+        If (cmd Is Nothing = False) Then
             Try
 
-                ccc.ExecuteNonQuery()
+                cmd.ExecuteNonQuery()
                 EH.SqlExecutedOK()
                 Return True
             Catch ex As Exception
@@ -821,10 +821,10 @@ Public MustInherit Class SQLService(Of t As {New, SqlObject})
             End If
 
             Try
-                Dim ccc As SqlCommand = GetCommandwitherr(con, sqldata)
-                If (ccc Is Nothing = False) Then
-                    Dim asql As String = CommandExtensions.GetsqlRaw(ccc)
-                    ccc.ExecuteNonQuery()
+                Dim cmd As SqlCommand = GetCommandwitherr(con, sqldata)
+                If (cmd Is Nothing = False) Then
+                    CommandExtensions.GetsqlRaw(cmd)
+                    cmd.ExecuteNonQuery()
                     EH.SqlExecutedOK()
                     Return True
                 End If

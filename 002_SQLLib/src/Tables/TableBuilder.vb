@@ -1,6 +1,5 @@
 Imports System.Data.SqlClient
 Imports System.Data
-Imports DBTYPE = System.Data.SqlDbType
 Namespace Tables
 ''' <summary>
 ''' Column definitions are keyed by name in CBList. The Addcolumn overloads create the dictionary,
@@ -36,7 +35,7 @@ Public Class TableBuilder
     ''' <summary>
     ''' Defaults give a nullable varchar(50) that is neither key nor identity.
     ''' </summary>
-    Public Function Addcolumn(ByVal columnName As String, Optional columnType As DBTYPE = DBTYPE.VarChar, Optional Allownull As Boolean = True, Optional size As Integer = 50, Optional ispk As Boolean = False, Optional isAutoIncrement As Boolean = False) As ColumnBuilder
+    Public Function Addcolumn(ByVal columnName As String, Optional columnType As SqlDbType = SqlDbType.VarChar, Optional Allownull As Boolean = True, Optional size As Integer = 50, Optional ispk As Boolean = False, Optional isAutoIncrement As Boolean = False) As ColumnBuilder
         If Me.CBList Is Nothing Then Me.CBList = New Dictionary(Of String, ColumnBuilder)
         Dim cb As New ColumnBuilder(Me, columnName, columnType, Allownull, size)
         cb.ISPK = ispk
@@ -171,7 +170,7 @@ Public Class TableBuilder
         ''' </summary>
         Public Property Size As Integer = 50
         Public Property ColumnName As String
-        Public Property ColumnType As DBTYPE = DBTYPE.VarChar
+        Public Property ColumnType As SqlDbType = SqlDbType.VarChar
 
 
         Public Property ShouldWrite As Boolean = True
@@ -258,26 +257,26 @@ Public Class TableBuilder
         ''' Any type not listed throws, for example Decimal or Guid. String maps to VarChar and
         ''' Byte() to fixed-length Binary.
         ''' </summary>
-        Private Function getsqltypefrom(stype As Type) As DBTYPE
+        Private Function getsqltypefrom(stype As Type) As SqlDbType
             If stype Is GetType(Integer) Then
-                Return DBTYPE.Int
+                Return SqlDbType.Int
             ElseIf stype Is GetType(Long) Then
-                Return DBTYPE.BigInt
+                Return SqlDbType.BigInt
             ElseIf stype Is GetType(Date) Then
-                Return DBTYPE.DateTime
+                Return SqlDbType.DateTime
             ElseIf stype Is GetType(String) Then
-                Return DBTYPE.VarChar
+                Return SqlDbType.VarChar
             ElseIf stype Is GetType(Short) Then
-                Return DBTYPE.SmallInt
+                Return SqlDbType.SmallInt
             ElseIf stype Is GetType(Byte()) Then
-                Return DBTYPE.Binary
+                Return SqlDbType.Binary
             ElseIf stype Is GetType(Boolean) Then
-                Return DBTYPE.Bit
+                Return SqlDbType.Bit
             ElseIf stype Is GetType(Single) Then
-                Return DBTYPE.Real
+                Return SqlDbType.Real
 
             ElseIf stype Is GetType(Double) Then
-                Return DBTYPE.Float
+                Return SqlDbType.Float
 
 
             End If
@@ -286,7 +285,7 @@ Public Class TableBuilder
 
         End Function
 
-        Public Sub New(parent As TableBuilder, columnName As String, Optional columnType As DBTYPE = DBTYPE.VarChar, Optional Allownull As Boolean = True, Optional size As Integer = 50)
+        Public Sub New(parent As TableBuilder, columnName As String, Optional columnType As SqlDbType = SqlDbType.VarChar, Optional Allownull As Boolean = True, Optional size As Integer = 50)
             Me.Parent = parent
             Me.ColumnName = columnName
             Me.ColumnType = columnType
@@ -469,11 +468,11 @@ Public Class TableBuilder
             If isuniqueid Then
                 sb += " uniqueidentifier"
 
-            ElseIf Me.ColumnType = DBTYPE.VarChar Then
+            ElseIf Me.ColumnType = SqlDbType.VarChar Then
                 sb += " varchar( " & Size & ") "
-            ElseIf Me.ColumnType = DBTYPE.Binary Then
+            ElseIf Me.ColumnType = SqlDbType.Binary Then
                 sb += " Binary( " & Size & ") "
-            ElseIf Me.ColumnType = DBTYPE.NVarChar OrElse Me.ColumnType = DBTYPE.Char OrElse Me.ColumnType = DBTYPE.NChar OrElse Me.ColumnType = DBTYPE.VarBinary Then
+            ElseIf Me.ColumnType = SqlDbType.NVarChar OrElse Me.ColumnType = SqlDbType.Char OrElse Me.ColumnType = SqlDbType.NChar OrElse Me.ColumnType = SqlDbType.VarBinary Then
                 sb += " " + Me.ColumnType.ToString + "( " & Size & ") "
 
             Else

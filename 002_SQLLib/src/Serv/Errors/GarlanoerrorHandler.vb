@@ -228,13 +228,13 @@ Public Class GarlaNoErrorHandler
         ''' </summary>
         Public Function Waitonevent() As Boolean
             If _rewaitConnect IsNot Nothing Then
-                Dim wawaiting = _rewaitConnect.WaitOne(0)
-                If wawaiting = False Then
+                Dim wasSet = _rewaitConnect.WaitOne(0)
+                If wasSet = False Then
                     _rewaitConnect.WaitOne()
 
 
                 End If
-                Return wawaiting
+                Return wasSet
             End If
             Return True
 
@@ -420,7 +420,7 @@ Public Class GarlaNoErrorHandler
         ' rethrows.
         If _ServiceChecker.Waitonevent Then
             If IsServicefail(sqlx) Then
-                Dim waserr = _ServiceChecker.WaitForservice
+                _ServiceChecker.WaitForservice()
             Else
                 ' Other SQL errors are rethrown only when HANDLE_ERRORS_IN_RELEASE is False.
                 ' Otherwise the caller goes on to log them.
@@ -434,7 +434,7 @@ Public Class GarlaNoErrorHandler
     End Sub
 
     Public Function WaitFORSQlOnConnect()
-        Dim waserr = _ServiceChecker.Waitonevent
+        _ServiceChecker.Waitonevent()
 
         Return True
     End Function
