@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress.XtraBars (bar manager, bars, bar items and their links), written from the
-' calls in 001_BRILETEC and 003_Upgrader. Bars are shown as WinForms ToolStrips inside the bar dock
+' calls in BRILETEC and Upgrader. Bars are shown as WinForms ToolStrips inside the bar dock
 ' controls; every bar item is a clickable ToolStrip item that raises ItemClick.
 
 Namespace XtraBars

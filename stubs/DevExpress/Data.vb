@@ -1,4 +1,4 @@
-' Stand-in for DevExpress.Data: the custom summary event that 001_BRILETEC handles, written from
+' Stand-in for DevExpress.Data: the custom summary event that BRILETEC handles, written from
 ' its caller (GridUtilities/CustomSummaryDict.vb).
 
 Namespace Data

@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress.XtraEditors (.Controls, .Mask, .Repository), written from the calls in
-' 001_BRILETEC and 003_Upgrader. Each editor is a WinForms control wrapping one standard control;
+' BRILETEC and Upgrader. Each editor is a WinForms control wrapping one standard control;
 ' its value is EditValue, which designers bind with Binding("EditValue", source, "Property", True).
 
 Imports DevExpress.XtraEditors.Controls

@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress.XtraGrid (grid control, grid view, columns, view info, menu, registrator),
-' written from the calls in 001_BRILETEC and 003_Upgrader. The grid shows its DataSource (a
+' written from the calls in BRILETEC and Upgrader. The grid shows its DataSource (a
 ' BindingSource in every caller) in a WinForms DataGridView; the view maps data-row handles 0..n-1 to
 ' the list's items, keeps the focused row and raises the view's events.
 

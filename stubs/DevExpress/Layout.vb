@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress.XtraLayout, DevExpress.XtraLayout.Utils and DevExpress.XtraDataLayout,
-' written from the calls in 001_BRILETEC and 003_Upgrader. The layout control is a container whose
+' written from the calls in BRILETEC and Upgrader. The layout control is a container whose
 ' controls the designers place themselves; its items hold those controls and their captions, which
 ' the control draws to the left of each item's control.
 

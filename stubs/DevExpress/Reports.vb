@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress.XtraReports.UI and DevExpress.XtraTreeList, written from the designer
-' calls in 001_BRILETEC (a report with three empty bands, a tree list on a sample form).
+' calls in BRILETEC (a report with three empty bands, a tree list on a sample form).
 
 Namespace XtraReports.UI
     Public Class Band

@@ -1,4 +1,4 @@
-' Stand-in for DevExpress.XtraBars.Ribbon, written from the calls in 001_BRILETEC and 003_Upgrader.
+' Stand-in for DevExpress.XtraBars.Ribbon, written from the calls in BRILETEC and Upgrader.
 ' The ribbon is a control docked at the top: a row of page headers and, below it, the items of the
 ' selected page's groups as large clickable ToolStrip buttons.
 

@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress.Utils, DevExpress.Utils.Drawing and DevExpress.Utils.Menu: only the
-' members that 001_BRILETEC and 003_Upgrader call, written from those callers.
+' members that BRILETEC and Upgrader call, written from those callers.
 
 Namespace Utils
     Public Enum DefaultBoolean
