@@ -8,7 +8,6 @@ Imports DevExpress.XtraGrid.Views.Grid.ViewInfo
 Imports System.ComponentModel
 #Region "Hide specified group's foother"
 
-' Add the MyGridInfoRegistrator, MyGridView and MyGridViewInfo classes
 Namespace HideableGroupRowFooters
     ''' <summary>
     ''' Pairs the view name "MyGridView" with MyGridView and its MyGridViewInfo.
@@ -68,7 +67,6 @@ Namespace HideableGroupRowFooters
         ''' </summary>
         Private footerVisible As Boolean = True
 
-        '-Pass a Group Footer Level to the event handler
 
         Public Sub New(ByVal aFooterLevel As Integer)
             Me._footerLevel = aFooterLevel
@@ -95,7 +93,6 @@ Namespace HideableGroupRowFooters
             MyBase.New(gridView)
         End Sub
 
-        ' Modify the CalcRowFooterInfo method to alter the Group Footer bounds
 
         Protected Overrides Sub CalcRowFooterInfo(ByVal ri As GridRowInfo, ByVal row As GridRow, ByVal nextRow As GridRow)
             ' Lays out this row's footers from the innermost level outward. A level hidden through
@@ -133,7 +130,6 @@ Namespace HideableGroupRowFooters
             Dim count As Integer = 0
             Do While count < ri.RowFooters.RowFooterCount
                 Dim e As New ShowGroupFooterEventArgs(currentRowFooterLevel)
-                '- Raise show footer event
                 RaiseShowGroupFooter(e)
                 If Not e.Visible Then
                     currentRowFooterLevel -= 1
@@ -195,7 +191,6 @@ Namespace HideableGroupRowFooters
             ' Walks from the row up through its parents, one level for each footer the base grid
             ' would show.
             For i As Integer = 0 To count - 1
-                ' Raise the ShowGroupFooter event
                 Dim e As New ShowGroupFooterEventArgs(View.GetRowLevel(currentRowFooterRowHandle))
                 RaiseShowGroupFooter(e)
                 If Not e.Visible Then
@@ -205,7 +200,6 @@ Namespace HideableGroupRowFooters
             Next
             Return result
         End Function
-        '-Add a private method that raises the ShowGroupFooter event
 
         Private Sub RaiseShowGroupFooter(ByVal args As ShowGroupFooterEventArgs)
             ' The event is raised only when this view info belongs to a MyGridView.
@@ -263,7 +257,6 @@ Namespace MyXtraGrid
         End Property
     End Class
 
-    '-Create a custom grid handler
     Public Class MyGridHandler
         Inherits DevExpress.XtraGrid.Views.Grid.Handler.GridHandler
 
