@@ -363,12 +363,18 @@ Public MustInherit Class ALog
 
     End Sub
 
-    Private Sub Logforms(ByVal msg As String, ByRef loggedtoform As String)
-        Dim dels As List(Of OneParameterDelegate)
+    ''' <summary>
+    ''' A copy of the registered forms' delegates taken under the lock, so forms can register or
+    ''' close while the copy is logged to.
+    ''' </summary>
+    Private Function FormDelegates() As List(Of OneParameterDelegate)
         SyncLock _lstForm
-            dels = New List(Of OneParameterDelegate)(_lstForm.Values)
+            Return New List(Of OneParameterDelegate)(_lstForm.Values)
         End SyncLock
-        For Each GUIdel As OneParameterDelegate In dels
+    End Function
+
+    Private Sub Logforms(ByVal msg As String, ByRef loggedtoform As String)
+        For Each GUIdel As OneParameterDelegate In FormDelegates()
             LogToForm(GUIdel, msg)
             loggedtoform = True
 
@@ -385,11 +391,7 @@ Public MustInherit Class ALog
         Dim logged As Boolean = False
 
         Try
-            Dim dels As List(Of OneParameterDelegate)
-            SyncLock _lstForm
-                dels = New List(Of OneParameterDelegate)(_lstForm.Values)
-            End SyncLock
-            For Each GUIdel As OneParameterDelegate In dels
+            For Each GUIdel As OneParameterDelegate In FormDelegates()
                 LogToForm(GUIdel, msg)
 
                 logged = True

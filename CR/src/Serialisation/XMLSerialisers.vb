@@ -22,19 +22,24 @@ Public Class XMLSerialise
     Public Sub Serialise(ByVal obj As Object)
         Try
             DirectoryCreator.CreateDirectory(Me.Path)
-            Dim ser As New System.Xml.Serialization.XmlSerializer((obj.GetType))
-            ' Written in memory first, so a failed write leaves the old file as it was.
-            Using ms As New System.IO.MemoryStream()
-                Using tw As System.IO.TextWriter = New System.IO.StreamWriter(ms)
-                    ser.Serialize(tw, obj)
-                End Using
-                System.IO.File.WriteAllBytes(_path, ms.ToArray())
-            End Using
+            WriteXml(_path, obj)
 
         Catch ex As Exception
             serr = ex.Message
 
         End Try
+    End Sub
+    ''' <summary>
+    ''' Written in memory first, so a failed write leaves the old file as it was.
+    ''' </summary>
+    Friend Shared Sub WriteXml(path As String, obj As Object)
+        Dim ser As New System.Xml.Serialization.XmlSerializer((obj.GetType))
+        Using ms As New System.IO.MemoryStream()
+            Using tw As System.IO.TextWriter = New System.IO.StreamWriter(ms)
+                ser.Serialize(tw, obj)
+            End Using
+            System.IO.File.WriteAllBytes(path, ms.ToArray())
+        End Using
     End Sub
     Public Function Deserialise(Of t)() As t
         If Not (IO.File.Exists(_path)) Then
@@ -76,14 +81,7 @@ Public Class XMLSerialiser
     Public Sub Serialise(ByVal obj As Object)
         Try
             DirectoryCreator.CreateDirectory(Me.Path)
-            Dim ser As New System.Xml.Serialization.XmlSerializer((obj.GetType))
-            ' Written in memory first, so a failed write leaves the old file as it was.
-            Using ms As New System.IO.MemoryStream()
-                Using tw As System.IO.TextWriter = New System.IO.StreamWriter(ms)
-                    ser.Serialize(tw, obj)
-                End Using
-                System.IO.File.WriteAllBytes(_path, ms.ToArray())
-            End Using
+            XMLSerialise.WriteXml(_path, obj)
 
         Catch ex As Exception
             serr = ex.Message

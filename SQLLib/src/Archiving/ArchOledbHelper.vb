@@ -36,7 +36,6 @@ Namespace Archiving
         End Enum
         Private _lstCD As New List(Of CR.Connections.IConnectionData)
         Public Sub DropTable(ByVal stableName As String, ByVal index As Connections)
-            Dim scon As String = GetOledbConStr(index)
             Dim cmd As New OleDbCommand
 
             Using con As New OleDbConnection

@@ -232,8 +232,9 @@ Public MustInherit Class ComSocketBase
 
         ' LastReceive is returned whether or not the second receive got data. Anything it did
         ' receive is appended to LastReceive's buffer. A full buffer has nothing left to receive.
-        If _settings.ReceiveBuffLen - LastReceive.ByteCount <= 0 Then Return LastReceive
-        Dim appendInfo As New BaseInfoSoc(LastReceive.soc, New CR.Bytes.ByteAppender(_settings.ReceiveBuffLen - LastReceive.ByteCount))
+        Dim remaining = _settings.ReceiveBuffLen - LastReceive.ByteCount
+        If remaining <= 0 Then Return LastReceive
+        Dim appendInfo As New BaseInfoSoc(LastReceive.soc, New CR.Bytes.ByteAppender(remaining))
 
         _appendHolder = appendInfo
         Dim bs As BaseInfoSoc = _TryRecAfterSend.RunAsyncAction(appendInfo)

@@ -382,13 +382,7 @@ Namespace AGarlaNo.Server
                 Dim apd As IPFunctions.AddressPort =
                     IPFunctions.GetRemoteAddressPort(soc)
 
-                SyncLock _dict
-                    If _dict.ContainsKey(apd.Address) Then
-                        Return _dict(apd.Address)
-                    Else
-                        Return Nothing
-                    End If
-                End SyncLock
+                Return GetSH(apd.Address)
 
             End Function
 
