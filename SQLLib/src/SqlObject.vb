@@ -439,7 +439,7 @@ Public MustInherit Class SqlObject
             End If
         End Sub
 
-        Public Overridable Sub SetParameterIndexes(i As Integer)
+        Public Overridable Sub SetParameterIndexes(ByRef i As Integer)
             If PDW Is Nothing Then i = 0
             If _lstUpdate IsNot Nothing Then
                 For Each ui In _lstUpdate
@@ -1312,7 +1312,8 @@ Public MustInherit Class SqlObject
                     setCurrentvalues(dr, curobj)
                     pdwParent.UpdateParentPropertyAddToList(parentobject, tdw, curobj, lst)
                 ElseIf pkr.FoundInHT Then
-                    pdwParent.Updateparent(parentobject, pkr.SQLOBJ)
+                    curobj = pkr.SQLOBJ
+                    pdwParent.Updateparent(parentobject, curobj)
                 End If
                 ' Nested joins are walked only below an object found or made for this row. Each is
                 ' given what its PDW.GetListObject returns for curobj.
@@ -1899,7 +1900,8 @@ Public MustInherit Class SqlObject
             End Sub
 
             Public Overrides Function GetFullSQLClause() As String
-                Dim sclause As String = ""
+                ' An empty list matches no row, so the filter still holds.
+                Dim sclause As String = "1 = 0 "
                 Dim nindex As Integer
                 If Lstvalue?.Count > 0 Then
                     sclause = sqlclause() & "("

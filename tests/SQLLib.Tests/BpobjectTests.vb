@@ -19,6 +19,14 @@ Public Class BpobjectTests
     End Sub
 
     <Fact>
+    Public Sub DataTableHolder_InitialiseSkipsAbstractTypesAndKeepsTheOthers()
+        ' This assembly holds the abstract BPRecord beside Region and Cust.
+        DataTableHolder.Inst.Initialise(GetType(Cust).Assembly.FullName)
+        ' A kept type's row needs no holder.
+        Assert.True(DataTableHolder.Inst.GetnewRow(GetType(Cust), Nothing).Table.Columns.Contains("Name"))
+    End Sub
+
+    <Fact>
     Public Sub UpdateAndDelete_SetAndWhereOnOnePropertyGetTheirOwnParameters()
         Dim u = Bpobject.BPQuery.GetNewUpdatequery(Of Cust)()
         u.Update(h.Name, "Bob")

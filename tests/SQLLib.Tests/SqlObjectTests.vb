@@ -18,6 +18,19 @@ Public Class SqlObjectTests
         cmd = ji.GetCommand
         Assert.Equal("Select tab0.*,tab1.* From Customers as tab0 inner join Orders as tab1 ON tab0.CustomerID = tab1.CustomerID Where tab1.Status in (@value0,@value1) Order By tab0.CustomerID DESC", Text(cmd))
         Assert.Equal("@value0=1;@value1=2", Params(cmd))
+
+        ' Customers with an order in status 1 and one in status 2: each join's filter has a parameter of its own.
+        ji = New Customer().SqlData
+        ji.InnerJoin("Orders").Where("Status", 1)
+        ji.InnerJoin("Orders").Where("Status", 2)
+        cmd = ji.GetCommand
+        Assert.Equal("Select tab0.*,tab1.*,tab2.* From Customers as tab0 inner join Orders as tab1 ON tab0.CustomerID = tab1.CustomerID inner join Orders as tab2 ON tab0.CustomerID = tab2.CustomerID Where tab1.Status = @value0 and tab2.Status = @value1", Text(cmd))
+        Assert.Equal("@value0=1;@value1=2", Params(cmd))
+
+        ' An empty list for WhereIn matches no customer, rather than dropping the filter.
+        ji = New Customer().SqlData
+        ji.WhereIn("Name", New String() {})
+        Assert.Equal("Select Customers.* From Customers Where 1 = 0", Text(ji.GetCommand))
     End Sub
 
     <Fact>
@@ -87,5 +100,18 @@ Public Class SqlObjectTests
         Assert.Same(lst(0), lst(0).Orders(1).Customer)
         Assert.Equal(#1/4/2024#, lst(1).Orders.Single.OrderDate)
         Assert.Empty(lst(2).Orders)
+
+        ' Two levels: each order's customer with all that customer's orders. The customer repeats on
+        ' every row, and each row still adds its order to the customer's list.
+        dt = New DataTable
+        For Each c In {"OrderID", "OrderDate", "CustomerID", "Status", "CustomerID1", "Name", "OrderID1", "OrderDate1", "CustomerID2", "Status1"}
+            dt.Columns.Add(c, If(c.StartsWith("OrderDate"), GetType(Date), If(c = "Name", GetType(String), GetType(Integer))))
+        Next
+        dt.Rows.Add(10, #1/2/2024#, 1, 1, 1, "Ann", 10, #1/2/2024#, 1, 1)
+        dt.Rows.Add(10, #1/2/2024#, 1, 1, 1, "Ann", 11, #1/3/2024#, 1, 2)
+        Dim oj = New Order().SqlData
+        oj.InnerJoin("Customer").InnerJoin("Orders")
+        Dim ords = CType(oj.BuildList(dt, New List(Of Order)), List(Of Order))
+        Assert.Equal({10, 11}, ords.Single.Customer.Orders.Select(Function(o) CInt(o.PrimaryKey)))
     End Sub
 End Class

@@ -1751,10 +1751,10 @@ nexti:
 
         Public Overrides ReadOnly Property TargetDrColumnName As String
             Get
-                If _datarowindex = 0 Then
+                If _Targetdatarowindex = 0 Then
                     Return TargetColumnName
                 End If
-                Return TargetColumnName + _datarowindex.ToString
+                Return TargetColumnName + _Targetdatarowindex.ToString
             End Get
         End Property
 

@@ -108,8 +108,7 @@ Public Class DBFGen(Of t As {Bpobject, New})
         lst.Add(sprop3)
         lst.Add(sprop4)
 
-        MyBase.SaveObject(obj, lst)
-        Return True
+        Return MyBase.SaveObject(obj, lst)
     End Function
 
     Public Overridable Function SaveObjectThreeProperties(obj As CR.IUniqueIDObject, sprop1 As Bpobject.BuilderProp, sprop2 As Bpobject.BuilderProp, sprop3 As Bpobject.BuilderProp) As Boolean

@@ -38,9 +38,10 @@ Public Class DataTableHolder
 
 
             For Each bpob As Type In ass.GetTypes
-                ' Bpobject itself and interfaces are skipped, and each remaining type is created
-                ' with Activator.CreateInstance, so it needs a public parameterless constructor.
-                If GetType(Bpobject).IsAssignableFrom(bpob) = True And bpob IsNot GetType(Bpobject) AndAlso bpob.IsInterface = False Then
+                ' Bpobject itself, interfaces, abstract and open generic types are skipped, and each
+                ' remaining type is created with Activator.CreateInstance, so it needs a public
+                ' parameterless constructor.
+                If GetType(Bpobject).IsAssignableFrom(bpob) = True And bpob IsNot GetType(Bpobject) AndAlso bpob.IsInterface = False AndAlso Not bpob.IsAbstract AndAlso Not bpob.ContainsGenericParameters Then
                     Dim bp = CType(Activator.CreateInstance(bpob), Bpobject)
                     Dim dt = BuildTable(bpob, bp.PropHolder)
 
