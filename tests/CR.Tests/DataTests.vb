@@ -37,6 +37,15 @@ Public Class DataTests
         Inherits Setting
     End Class
 
+    <Serializable()>
+    Public Class Tracked
+        Public Shared Made As Boolean
+        <Runtime.Serialization.OnDeserialized()>
+        Private Sub Done(ctx As Runtime.Serialization.StreamingContext)
+            Made = True
+        End Sub
+    End Class
+
     <Fact>
     Public Sub ByteBuffersAppendPrependAndCut()
         Dim ba As New ByteAppender("abc")
@@ -121,6 +130,10 @@ Public Class DataTests
         Dim bs As New CR.Serialisation.BinarySerialiser(Path.Combine(dir, "c", "s.bin"))
         bs.Serialise(s)
         Assert.Equal(2525, bs.DeSerialise(Of Setting)().Port)
+        ' A file that names another type is refused before that type is made.
+        bs.Serialise(New Tracked)
+        Assert.Null(bs.DeSerialise(Of Setting)())
+        Assert.False(Tracked.Made)
         Dim serr = ""
         Dim hp = Path.Combine(dir, "h.xml")
         CR.General.XMLSerialiseHelper.SerailizetoFile(hp, s, serr)

@@ -44,6 +44,9 @@ Public Class FaultTests
             direct.Name = "set elsewhere"
             Assert.Equal("set elsewhere", buffered.Name)
             Assert.Equal("set elsewhere", buffered.Name)
+            ' A missing time read twice gives its default both times.
+            Assert.Equal(TimeSpan.Zero, buffered.Due)
+            Assert.Equal(TimeSpan.Zero, buffered.Due)
         Finally
             Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\CRTests\" & key, False)
         End Try
@@ -59,6 +62,15 @@ Public Class FaultTests
         Assert.Equal(0, ba.GetLastIndexOf("he"))
         Assert.Equal(-1, New CR.Bytes.ByteAppender("aXb").GetLastIndexOf("ab"))
         Assert.Equal(1, New CR.Bytes.ByteAppender("aaa").GetLastIndexOf("aa"))
+    End Sub
+
+    <Fact>
+    Public Sub ByteAppenderSplitsAtTheFirstSeparatorAndChecksItsEnd()
+        Assert.Equal({"a", "b=c"}, New CR.Bytes.ByteAppender("a=b=c").SplitfromFirstChar("="c))
+        Assert.Equal({"ab"}, New CR.Bytes.ByteAppender("ab=").SplitfromFirstChar("="c))
+        Assert.True(New CR.Bytes.ByteAppender("abc").Endswith("bc"))
+        Assert.False(New CR.Bytes.ByteAppender("c").Endswith("abc"))
+        Assert.False(New CR.Bytes.ByteAppender("").Endswith("a"))
     End Sub
 
     <Fact>

@@ -48,6 +48,14 @@ Public Class StoreTests
                 WriteString(value)
             End Set
         End Property
+        Public Property Due As TimeSpan
+            Get
+                Return ReadShortTime()
+            End Get
+            Set(value As TimeSpan)
+                WriteShortTime(value)
+            End Set
+        End Property
     End Class
 
     Private Shared Function NewKey() As String

@@ -303,7 +303,7 @@ Public Class ByteAppender
                 strcolleted &= ChrW(_buff(i))
             End If
         Next
-        If i < _buff.Length - 1 Then
+        If i < _buff.Length Then
             strcolleted = GetStringAtEnd(i + 1)
         Else
             strcolleted = Me.GetString
@@ -651,6 +651,7 @@ Public Class ByteAppender
         Dim len As Integer
         Dim endpos As Integer = _buff.Length - 1
         Do While len < str.Length
+            If endpos < 0 Then Return False
             If endpos = _buff.Length - 1 Then
                 If Buff(endpos) = 0 Then
                 Else

@@ -115,7 +115,7 @@ Namespace Reg
 
         ''' <summary>
         ''' CreateSubKey needs write access to HKLM. If it throws, the path is opened read-only
-        ''' instead. A missing value returns Nothing.
+        ''' instead. A missing value, or a path that cannot be opened, returns Nothing.
         ''' </summary>
         Private Function ReadFromReg(ByVal KeyName As String) As Object
             Dim key As Microsoft.Win32.RegistryKey
@@ -124,7 +124,7 @@ Namespace Reg
             Catch ex As Exception
                 key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(RegPath, False)
             End Try
-
+            If key Is Nothing Then Return Nothing
             Return key.GetValue(KeyName)
         End Function
 
@@ -245,7 +245,8 @@ Namespace Reg
         ''' Only the time of day is kept. The default Nothing is TimeSpan.Zero.
         ''' </summary>
         Protected Function ReadShortTime(Optional ByVal defaultval As TimeSpan = Nothing, <Runtime.CompilerServices.CallerMemberName()> Optional ByVal KeyName As String = Nothing) As TimeSpan
-            Dim sval As String = Read(KeyName, defaultval)
+            ' The default goes in as the text WriteShortTime stores, which the cache may hand back.
+            Dim sval As String = Read(KeyName, Format(Today + defaultval, DateFMT.ShortTime))
             If sval <> "" Then
                 Dim res As DateTime
                 If DateTime.TryParseExact(sval, DateFMT.ShortTime, System.Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, res) Then
