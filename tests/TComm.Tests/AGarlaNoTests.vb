@@ -32,6 +32,24 @@ Public Class AGarlaNoTests
         End Class
     End Class
 
+    ''' <summary>One holder per client port; counts what it sends.</summary>
+    Public Class PortsEcho
+        Inherits DictEcho
+        Public Sends As Integer
+        Public Sub New(port As Integer)
+            MyBase.New(port)
+        End Sub
+        Public Overrides ReadOnly Property HasRemoteConnsFromSameIP As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+        Public Overrides Function SendBuff(ba As BawithSoc) As BawithSoc
+            Threading.Interlocked.Increment(Sends)
+            Return MyBase.SendBuff(ba)
+        End Function
+    End Class
+
     Public Class StrQueue
         Inherits ByteQueueWithSocket(Of String)
         Public Replies As New Concurrent.ConcurrentQueue(Of String)
@@ -68,6 +86,31 @@ Public Class AGarlaNoTests
             End Using
         Finally
             If srv.IsConnectedandRunning Then srv.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClientThatLeavesIsDroppedFromTheTable()
+        Dim port = FreePort()
+        Dim srv As New PortsEcho(port)
+        Assert.True(srv.Connect())
+        Try
+            Using gone As New TcpClient("127.0.0.1", port)
+                Write(gone, "a")
+                Assert.Equal("ECHO:a", ReadUntil(gone, "ECHO:a"))
+            End Using
+            Using cl As New TcpClient("127.0.0.1", port)
+                Write(cl, "b")
+                Assert.Equal("ECHO:b", ReadUntil(cl, "ECHO:b"))
+                ' Sends to all reach only the client still connected.
+                Assert.True(WaitFor(Function()
+                                        srv.Sends = 0
+                                        srv.SendToAll(New BawithSoc(New ByteAppender("all")))
+                                        Return srv.Sends = 1
+                                    End Function))
+            End Using
+        Finally
+            srv.Close()
         End Try
     End Sub
 

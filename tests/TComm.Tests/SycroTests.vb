@@ -45,4 +45,13 @@ Public Class SycroTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SockBuffCloseClosesASocketThatIsNotConnected()
+        Dim soc As New Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
+        Dim sb As New SockBuff(Nothing)
+        sb.SetSock(soc)
+        sb.Close()
+        Assert.Throws(Of ObjectDisposedException)(Function() soc.Available)
+    End Sub
+
 End Class

@@ -234,13 +234,13 @@ Namespace SycroSocket
     End Sub
 
     ''' <summary>
-    ''' Only closes a socket that reports Connected, but always drops the reference. Listening
-    ''' sockets are never Connected, so they need CloseAlways.
+    ''' Closes the socket, connected or not (after a failed send it no longer reports Connected),
+    ''' and drops the reference.
     ''' </summary>
     Public Sub Close()
       Try
         If _soc IsNot Nothing Then
-          If _soc.Connected Then _soc.Close()
+          _soc.Close()
           _soc = Nothing
         End If
       Catch ex As Exception

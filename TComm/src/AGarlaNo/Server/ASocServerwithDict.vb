@@ -144,6 +144,19 @@ Namespace AGarlaNo.Server
             _ADictBase.Disconnectall()
         End Sub
 
+        ''' <summary>
+        ''' A read loop that ends (the client closed or reset) takes its holder out of the table and
+        ''' closes its socket, so sends to all no longer reach it.
+        ''' </summary>
+        Protected Overrides Sub ReadCallback(ar As IAsyncResult)
+            MyBase.ReadCallback(ar)
+            Dim ba As BawithSoc = TryCast(ar.AsyncState, BawithSoc)
+            If ba IsNot Nothing AndAlso ba.ReadWritelen = 0 AndAlso _ConState.Isconnected Then
+                _ADictBase.RemoveSocket(ba.Soc)
+                ba.Soc.Close()
+            End If
+        End Sub
+
 #End Region
 
 #Region "Dictionary handler"
@@ -158,6 +171,10 @@ Namespace AGarlaNo.Server
             Protected _parent As ASocServerwithDict
 
             Public MustOverride Sub AddUpdateSocket(soc As Socket)
+            ''' <summary>
+            ''' Drops the holder whose socket is soc. A holder given a newer socket stays.
+            ''' </summary>
+            Public MustOverride Sub RemoveSocket(soc As Socket)
             Public MustOverride Sub Disconnectall()
             Public MustOverride Sub SendToAll(ba As BawithSoc)
             Public MustOverride Sub SenddToIpAddress(ipaddress As String,
@@ -331,6 +348,14 @@ Namespace AGarlaNo.Server
                 End SyncLock
             End Sub
 
+            Public Overrides Sub RemoveSocket(soc As Socket)
+                SyncLock _dict
+                    For Each ipint In _dict.Where(Function(kv) kv.Value.ClientSoc Is soc).Select(Function(kv) kv.Key).ToList()
+                        _dict.Remove(ipint)
+                    Next
+                End SyncLock
+            End Sub
+
             ''' <summary>
             '''  When server shutdown, disconnect all remote
             ''' </summary>
@@ -423,6 +448,16 @@ Namespace AGarlaNo.Server
                     End If
                 End SyncLock
 
+            End Sub
+
+            Public Overrides Sub RemoveSocket(soc As Socket)
+                SyncLock _dict
+                    For Each portHolders In _dict.Values
+                        For Each prt In portHolders.Where(Function(kv) kv.Value.ClientSoc Is soc).Select(Function(kv) kv.Key).ToList()
+                            portHolders.Remove(prt)
+                        Next
+                    Next
+                End SyncLock
             End Sub
 
             ''' <summary>
