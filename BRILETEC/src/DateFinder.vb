@@ -81,16 +81,21 @@ Public Class DateFinder
                         ._PeriodHolder.BarPeriodTimes.Tag = pi.Interval
                         .setNextButton(pi.Interval)
                     Else
-                        ' Saved period info without a start day restores the Today entry, but
-                        ' BarPeriodTimes.Tag stays unset.
+                        ' Saved period info without a start day restores the Today entry and the
+                        ' One Day period.
                         Dim start As New StartDatetime("Today", Now, DateInterval.Day)
                         ._PeriodHolder.BarStartDay.Tag = start
                         ._PeriodHolder.BarStartDay.Caption = "Today"
                         ._PeriodHolder.BarPeriodTimes.Caption = "One Day"
+                        ._PeriodHolder.BarPeriodTimes.Tag = DateInterval.Day
+                        .setNextButton(DateInterval.Day)
                     End If
                 Else ' pi Is Nothing
+                    ' The One Day period shown is also the one Next steps by and the one saved.
                     ._PeriodHolder.BarStartDay.Caption = "Today"
                     ._PeriodHolder.BarPeriodTimes.Caption = "One Day"
+                    ._PeriodHolder.BarPeriodTimes.Tag = DateInterval.Day
+                    .setNextButton(DateInterval.Day)
                 End If
                 ' From here on, edits in the editors are saved again.
                 ._shouldserialise = True

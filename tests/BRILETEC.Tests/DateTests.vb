@@ -139,5 +139,20 @@ Public Class DateTests
             Assert.Equal("One Week", h2.Periods.Caption)
             Assert.Equal("Next Week", h2.NextBar.Caption)
         End Using
+
+        ' With no period chosen, the One Day shown is what Next steps by and what a restart shows.
+        DateFinder.SetSerialPath(TempDir())
+        Dim h3 As New Holder
+        Using h3.Frm
+            Dim df = NewDateFinder(h3)
+            MenuItem(h3.StartDay, "Yesterday").PerformClick()
+            h3.NextBar.PerformClick()
+            Assert.Equal(Today.AddHours(8), df.RDdates.ReportEndDate)
+        End Using
+        Dim h4 As New Holder
+        Using h4.Frm
+            NewDateFinder(h4)
+            Assert.Equal("One Day", h4.Periods.Caption)
+        End Using
     End Sub
 End Class

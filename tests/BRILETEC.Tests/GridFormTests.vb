@@ -81,6 +81,15 @@ Public Class GridFormTests
     End Sub
 
     <Fact>
+    Public Sub LookupBuilder_SetToFirstValue_SelectsTheFirstRowByItsValue()
+        Dim people As New List(Of Person) From {New Person With {.Name = "Ann", .PrimaryKey = 1}, New Person With {.Name = "Bob", .PrimaryKey = 2}}
+        Using le As New DevExpress.XtraEditors.LookUpEdit
+            NewStuff.SWLookupBuilder.UpdateLookup(people, "Name", "PrimaryKey", le, True)
+            Assert.Equal(1, le.EditValue)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FormGridH_DeleteWithAnOpenEditor_LeavesTheOtherRows()
         Dim svc As New JobService("a", "b"), h = JobGrid()
         Using h.Frm

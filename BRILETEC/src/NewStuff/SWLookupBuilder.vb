@@ -35,10 +35,10 @@ Namespace NewStuff
                 rel.Properties.ValueMember = ld.ValueMember
             End If
 
-            ' The first element itself becomes EditValue, not its ValueMember field. An empty list
-            ' leaves EditValue unchanged.
+            ' The first element's ValueMember field becomes EditValue, or the element itself when
+            ' there is no ValueMember. An empty list leaves EditValue unchanged.
             If (setTofirstValue AndAlso ld.Lst.Count > 0) Then
-                rel.EditValue = ld.Lst(0)
+                rel.EditValue = If(ld.ValueMember <> "", CallByName(ld.Lst(0), ld.ValueMember, CallType.Get), ld.Lst(0))
             End If
         End Sub
 
